@@ -1,0 +1,44 @@
+using System.Drawing;
+using System.Drawing.Imaging;
+
+namespace BELLERO
+{
+	namespace Tile
+	{
+		/// <summary>
+		/// Summary description for CVillagesCanvas.
+		/// </summary>
+		public class CVillagesCanvas : CCanvas
+		{
+			//
+			// Constructors
+			//
+			public CVillagesCanvas()
+			{
+				TilesArray = new Bitmap[4, 8];
+			}
+
+			//
+			// Methods
+			//
+			// Overide
+			public override void SetPictureFile(Bitmap PictureFile)
+			{
+				for (int Col = 0; Col < 8; Col++)
+				{
+					for (int Row = 0; Row < 4; Row++)
+					{
+						Rectangle rectRegion = new Rectangle(
+							Col * 128,
+							Row * 64,
+							128,
+							64
+						);
+
+						TilesArray[Row, Col] = PictureFile.Clone(rectRegion, PictureFile.PixelFormat);
+					}
+				}
+			}
+		}
+	}
+}
