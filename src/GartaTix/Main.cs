@@ -9,6 +9,7 @@ using Microsoft.Xna.Framework.GamerServices;
 using Microsoft.Xna.Framework.Graphics;
 using Microsoft.Xna.Framework.Input;
 using Microsoft.Xna.Framework.Media;
+using Microsoft.Xna.Framework.Storage;
 using System.IO;
 using StarCross;
 using SpaceAdventure;
@@ -164,7 +165,7 @@ namespace GartaTix
             difficulty = 2f;
 
             Viewport port = graphics.GraphicsDevice.Viewport;
-            aspectRatio = port.Width/graphics.GraphicsDevice.Viewport.Height;
+            aspectRatio = (float)port.Width/graphics.GraphicsDevice.Viewport.Height;
 
             //call base initializer
             base.Initialize();

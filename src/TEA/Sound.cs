@@ -35,9 +35,9 @@ namespace TEA
         {
             audio_engine = new AudioEngine("Content\\Audio\\Music_Archive.xgs");
             sound_bank = new SoundBank(audio_engine, "Content\\Audio\\Sound.xsb");
-            bgmusic = new WaveBank(audio_engine, "Content\\Audio\\BGM.xwb", 0, 2);
-            soundfx = new WaveBank(audio_engine, "Content\\Audio\\SFX.xwb", 0, 2);
-            voice = new WaveBank(audio_engine, "Content\\Audio\\Voice.xwb", 0, 2);
+            bgmusic = new WaveBank(audio_engine, "Content\\Audio\\BGM.xwb");
+            soundfx = new WaveBank(audio_engine, "Content\\Audio\\SFX.xwb");
+            voice = new WaveBank(audio_engine, "Content\\Audio\\Voice.xwb");
             sfx = new List<Cue>();
             voices = new List<Cue>();
             maxSfx = 10;
