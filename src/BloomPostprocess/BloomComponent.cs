@@ -86,7 +86,8 @@ namespace BloomPostprocess
             BloomSettings settings = Settings;
 
             // Half-size copy of the scene; from it the bright parts and each pixel's grey.
-            Pass(renderTarget1, sceneRenderTarget, BlendState.Opaque, 1);
+            GraphicsDevice.SetRenderTarget(renderTarget1);
+            Draw(sceneRenderTarget, BlendState.Opaque, 1, Vector2.Zero);
             renderTarget1.GetData(pixels);
             float threshold = settings.BloomThreshold;
             for (int i = 0; i < pixels.Length; i++)
@@ -132,12 +133,6 @@ namespace BloomPostprocess
         static float Gaussian(int offset, float amount)
         {
             return amount <= 0 ? 1 : (float)Math.Exp(-(offset * offset) / (2 * amount * amount));
-        }
-
-        void Pass(RenderTarget2D target, Texture2D source, BlendState blend, float share)
-        {
-            GraphicsDevice.SetRenderTarget(target);
-            Draw(source, blend, share, Vector2.Zero);
         }
 
         /// <summary>
