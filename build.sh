@@ -5,3 +5,11 @@ cd "$(dirname "$0")"
 
 # Scanner window (Visual Basic, WPF): built only, WPF does not run on Linux.
 dotnet build src/App.vbproj -nologo -v q
+
+# Map editor (C#, Windows Forms, net48): the test project builds src/BELLERO/BELLERO.csproj; the
+# test runs under Mono with a display (Xvfb) and MONO_IOMAP=all for the editor's backslash paths.
+# A load error would stop it at a modal box, hence the timeout.
+dotnet build tests/EditorTests/EditorTests.csproj -nologo -v q
+XUNIT="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
+MONO_IOMAP=all timeout 300 xvfb-run -a -n $((200 + RANDOM % 700)) -s "-screen 0 1280x1024x24" \
+    mono "$XUNIT" tests/EditorTests/bin/Debug/net48/EditorTests.dll

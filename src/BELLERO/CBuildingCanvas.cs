@@ -34,7 +34,7 @@ namespace BELLERO
 				}
 				else
 				{
-					this.Tile = new Bitmap(FileName);
+					this.Tile = new Bitmap(FileName.Replace('\\', Path.DirectorySeparatorChar));
 				}
 
 				// Update progress bar

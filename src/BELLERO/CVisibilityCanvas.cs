@@ -30,7 +30,7 @@ namespace BELLERO
 				{
 					if (File.Exists(FileName + ".gif"))
 					{
-						Bitmap pictureFile = new Bitmap(FileName + ".gif");
+						Bitmap pictureFile = new Bitmap((FileName + ".gif").Replace('\\', Path.DirectorySeparatorChar));
 
 						for (int Col = 0; Col < 9; Col++)
 						{

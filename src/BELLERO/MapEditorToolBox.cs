@@ -54,7 +54,7 @@ namespace BELLERO
 		/// working directory. The same instance is shared by every button, and SetImage compares
 		/// against it by reference.
 		/// </summary>
-		private Bitmap	cancelBitmap = new Bitmap(@".\gfx\Icones\Cancel.gif");
+		private Bitmap	cancelBitmap = new Bitmap(@".\gfx\Icones\Cancel.gif".Replace('\\', System.IO.Path.DirectorySeparatorChar));
 
 		#region Public
 		public MapEditorToolBox()

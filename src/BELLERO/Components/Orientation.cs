@@ -3,7 +3,7 @@ namespace BELLERO.Components
 	using System.Drawing;
 	using System.Windows.Forms;
 	using System.ComponentModel;
-  using BELLERO.Units.UnitAnimation;
+  using BELLERO.Units;
 
 	/// <summary>
 	/// Summary description for Orientation.

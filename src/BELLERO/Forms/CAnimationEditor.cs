@@ -3,6 +3,7 @@ using System.Drawing;
 using System.IO;
 using System.Windows.Forms;
 using BELLERO.Units;
+using Library = BELLERO;
 
 namespace BELLERO.Forms
 {

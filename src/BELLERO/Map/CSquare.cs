@@ -21,7 +21,8 @@ namespace BELLERO.Map
             Tundra,
             Coast,
             Sea,
-            Ocean
+            Ocean,
+            None
         }
 
         /// <summary>
@@ -538,6 +539,44 @@ namespace BELLERO.Map
                 }
                 return ObjectValue;
             }
+        }
+
+        /// <summary>
+        /// Applies a level deletion made in the rules (Rules.ItemDeleted, Rules.Deleted...Level,
+        /// 1-based): a level equal to the deleted one becomes 0 and a higher one drops by 1, so each
+        /// level still names the same rule entry.
+        /// </summary>
+        public void CleanDeleted()
+        {
+            if (!Rules.ItemDeleted)
+            {
+                return;
+            }
+            for (int border = 0; border < 4; border++)
+            {
+                this.fortificationLevel[border] = CleanLevel(this.fortificationLevel[border], Rules.DeletedFortificationLevel);
+            }
+            for (int road = 0; road < 8; road++)
+            {
+                this.roads[road] = CleanLevel(this.roads[road], Rules.DeletedRoadLevel);
+            }
+            this.farmingLevel = CleanLevel(this.farmingLevel, Rules.DeletedFarmLevel);
+            this.colonyLevel = CleanLevel(this.colonyLevel, Rules.DeletedColonyLevel);
+            this.mineLevel = CleanLevel(this.mineLevel, Rules.DeletedMineLevel);
+            this.plateformLevel = CleanLevel(this.plateformLevel, Rules.DeletedPlateformLevel);
+            this.outpostLevel = CleanLevel(this.outpostLevel, Rules.DeletedOutpostLevel);
+            this.fortressLevel = CleanLevel(this.fortressLevel, Rules.DeletedFortressLevel);
+            this.airbaseLevel = CleanLevel(this.airbaseLevel, Rules.DeletedAirbaseLevel);
+            this.harbourLevel = CleanLevel(this.harbourLevel, Rules.DeletedHarbourLevel);
+        }
+
+        private static ushort CleanLevel(ushort level, int deletedLevel)
+        {
+            if (deletedLevel == 0 || level < deletedLevel)
+            {
+                return level;
+            }
+            return level == deletedLevel ? (ushort)0 : (ushort)(level - 1);
         }
     }
 }

@@ -462,6 +462,27 @@ namespace BELLERO.Tile
     ushort[] line = new ushort[RoadRules.RoadLevelArray.Count];
     ushort[] column = new ushort[RoadRules.RoadLevelArray.Count];
     #region Public
+    /// <summary>
+    /// For each road level, marks the directions (CIsoLibrary.Direction order, roads holding
+    /// 1-based levels) whose road is of that level: N, NE, E and SE give the sheet line (bits 1, 2,
+    /// 4, 8), S, SW, W and NW the column. A level with no road keeps RoadLevel 0.
+    /// </summary>
+    public void SelectTileRoad(CSquare square)
+    {
+      for (int i = 0; i < RoadLevel.Length; i++)
+      {
+        RoadLevel[i] = 0;
+        line[i] = column[i] = 0;
+        for (int d = 0; d < 8; d++)
+        {
+          if (square.roads[d] != i + 1) continue;
+          RoadLevel[i] = (ushort)(i + 1);
+          if (d < 4) line[i] |= (ushort)(1 << d);
+          else column[i] |= (ushort)(1 << (d - 4));
+        }
+      }
+    }
+
     public void Render(ref Graphics graphics, int lineMap, int columnMap, ref CRoadCanvasArray roadCanvasArray)
     {
       int x, y;
@@ -490,7 +511,7 @@ namespace BELLERO.Tile
   public class CBackgroundTileGrid
   {
     #region Attribute
-    CBackgroundCanvasArray backgroundCanvasArray = null;
+    CBackgroundCanvasArray backgroundCanvasArray = new CBackgroundCanvasArray();
 
     public CBackgroundTile[,] TileArray;
     protected Size gridSize;
@@ -594,13 +615,13 @@ namespace BELLERO.Tile
   public class CForegroundTileGrid
   {
     #region Attribute
-    CReliefCanvasArray reliefCanvasArray;
-    CRiverCanvasArray riverCanvasArray;
-    CFortificationCanvasArray fortificationCanvasArray;
-    CFarmingCanvasArray farmingCanvasArray;
-    CBuildingCanvasArray buildingCanvasArray;
-    CVillagesCanvasArray villagesCanvasArray;
-    CRoadCanvasArray roadCanvasArray;
+    CReliefCanvasArray reliefCanvasArray = new CReliefCanvasArray();
+    CRiverCanvasArray riverCanvasArray = new CRiverCanvasArray();
+    CFortificationCanvasArray fortificationCanvasArray = new CFortificationCanvasArray();
+    CFarmingCanvasArray farmingCanvasArray = new CFarmingCanvasArray();
+    CBuildingCanvasArray buildingCanvasArray = new CBuildingCanvasArray();
+    CVillagesCanvasArray villagesCanvasArray = new CVillagesCanvasArray();
+    CRoadCanvasArray roadCanvasArray = new CRoadCanvasArray();
 
     public CReliefTile[,] ReliefTileArray;
     public CRiverTile[,] RiverTileArray;

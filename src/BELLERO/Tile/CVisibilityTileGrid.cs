@@ -13,7 +13,7 @@ namespace BELLERO.Tile
     {
         #region Preloaded
 
-        private CVisibilityCanvasArray visibilityCanvasArray;
+        private CVisibilityCanvasArray visibilityCanvasArray = new CVisibilityCanvasArray();
 
         #endregion
 

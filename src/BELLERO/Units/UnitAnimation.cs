@@ -192,6 +192,21 @@ namespace BELLERO.Units
         }
         protected UInt16 fps;
 
+        /// <summary>
+        /// The stored picture of a frame in one orientation, with the centre of that frame; null
+        /// when there are no frames or the frame is out of range. The picture is returned as
+        /// stored: color and the ColorMode palettes are not applied yet.
+        /// </summary>
+        public Bitmap GetFrame(Orientation orientation, UInt16 Frame, Color color, out Point center)
+        {
+            center = FrameCenter((int)orientation, Frame);
+            if (numberOfFrames == 0 || Frame >= numberOfFrames)
+            {
+                return null;
+            }
+            return FrameArray[(int)orientation, Frame];
+        }
+
         public static ColorPalette SmokeAndShadow(ColorPalette palette)
         {
             // Cascade of gray for smoke

@@ -119,6 +119,24 @@ namespace BELLERO.WorldView
         }
         protected bool showVisibility = true;
 
+        /// <summary>
+        /// The view draws on viewport over clientArea. The grids cover that area in tiles, a
+        /// column every 64 pixels and a line every 64 pixels plus the tiles cut by the edges, with
+        /// an even number of columns since the foreground draws them in pairs.
+        /// </summary>
+        public CWorldView(Graphics viewport, Rectangle clientArea)
+        {
+            pViewport = viewport;
+            pClientArea = clientArea;
+            pBackBuffer = new Bitmap(clientArea.Width, clientArea.Height);
+
+            background = new CBackgroundTileGrid();
+            foreground = new CForegroundTileGrid();
+            visibility = new CVisibilityTileGrid();
+            Size viewSize = new Size((clientArea.Width / CIsoLibrary.SquareHalfWidth + 3) / 2 * 2, clientArea.Height / CIsoLibrary.SquareHeight + 2);
+            background.ViewSize = foreground.ViewSize = visibility.ViewSize = viewSize;
+        }
+
         public void CreateMap()
         {
             if (memoryMap != null)
