@@ -1,6 +1,9 @@
 using System;
 using System.Drawing;
+using System.IO;
+using System.Runtime.Serialization.Formatters.Binary;
 using System.Windows.Forms;
+using BELLERO.Constants;
 using BELLERO.Map;
 using BELLERO.WorldView;
 
@@ -94,13 +97,12 @@ namespace BELLERO
 			this.menuItemNewMap.Shortcut = System.Windows.Forms.Shortcut.CtrlN;
 			this.menuItemNewMap.Text = "New map";
 			this.menuItemNewMap.Click += new System.EventHandler(this.menuItemNewMap_Click);
-			// Scenario files (Scenario, CConstant_String.FileExt_Scenario) are not read or written yet.
 			this.menuItemOpenScenario.Index = 1;
-			this.menuItemOpenScenario.Enabled = false;
 			this.menuItemOpenScenario.Text = "Open scenario...";
+			this.menuItemOpenScenario.Click += new System.EventHandler(this.menuItemOpenScenario_Click);
 			this.menuItemSaveScenario.Index = 2;
-			this.menuItemSaveScenario.Enabled = false;
 			this.menuItemSaveScenario.Text = "Save scenario...";
+			this.menuItemSaveScenario.Click += new System.EventHandler(this.menuItemSaveScenario_Click);
 			this.menuItemSeparator1.Index = 3;
 			this.menuItemSeparator1.Text = "-";
 			this.menuItemExit.Index = 4;
@@ -158,6 +160,8 @@ namespace BELLERO
 			this.panelMap.Name = "panelMap";
 			this.panelMap.Paint += new System.Windows.Forms.PaintEventHandler(this.panelMap_Paint);
 			this.panelMap.SizeChanged += new System.EventHandler(this.panelMap_SizeChanged);
+			this.panelMap.MouseDown += new System.Windows.Forms.MouseEventHandler(this.panelMap_MouseDown);
+			this.panelMap.MouseMove += new System.Windows.Forms.MouseEventHandler(this.panelMap_MouseMove);
 			// 
 			// MainWindow
 			// 
@@ -236,6 +240,122 @@ namespace BELLERO
 		{
 			if (worldView != null && panelMap.Width > 0 && panelMap.Height > 0)
 				CreateView(worldView.ViewPoint);
+		}
+
+		/// <summary>
+		/// A left click paints the square under the mouse with the tool chosen in the tool box; a
+		/// drag paints each square it enters, and a road joins each square to the one before.
+		/// </summary>
+		private void panelMap_MouseDown(object sender, System.Windows.Forms.MouseEventArgs e)
+		{
+			if (e.Button != MouseButtons.Left)
+				return;
+			worldMap.currentPoint = new Point(-1, -1);
+			PaintSquare(e.X, e.Y);
+		}
+
+		private void panelMap_MouseMove(object sender, System.Windows.Forms.MouseEventArgs e)
+		{
+			if (e.Button == MouseButtons.Left)
+				PaintSquare(e.X, e.Y);
+		}
+
+		/// <summary>
+		/// Paints the square under a point of the view through the map's Set method of the chosen
+		/// tool; the brush tools take the brush size, rivers and walls the border under the mouse.
+		/// </summary>
+		private void PaintSquare(int x, int y)
+		{
+			int line, column, localX, localY;
+			if (!worldView.FindMapTile(x, y, out line, out column, out localX, out localY))
+				return;
+			Point point = new Point(column, line);
+			if (point == worldMap.currentPoint)
+				return;
+			int brush = toolBox.GetBrushRange();
+			CSquare.eBorderPosition border = worldMap.GetSquare(point).GetMousePosition(localX, localY);
+			if (toolBox.IsBackground())
+				worldMap.SetBackground(brush, point, toolBox.GetBackground());
+			else if (toolBox.IsRelief())
+				worldMap.SetRelief(brush, point, toolBox.GetRelief());
+			else if (toolBox.IsVegetation())
+				worldMap.SetVegetation(brush, point, toolBox.GetVegetation());
+			else if (toolBox.IsRiver())
+				worldMap.SetRiver(point, border, toolBox.GetRiver(), true);
+			else if (toolBox.IsFortification())
+				worldMap.SetFortification(point, border, toolBox.GetFortification());
+			else if (toolBox.IsFarming())
+				worldMap.SetFarming(brush, point, toolBox.GetFarming());
+			else if (toolBox.IsRoad())
+				worldMap.SetRoad(worldMap.currentPoint, point, toolBox.GetRoad());
+			else if (toolBox.IsAirbase())
+				worldMap.SetAirbase(point, toolBox.GetAirbase());
+			else if (toolBox.IsHarbour())
+				worldMap.SetHarbour(point, toolBox.GetHarbour());
+			else if (toolBox.IsOutpost())
+				worldMap.SetOutpost(point, toolBox.GetOutpost());
+			else if (toolBox.IsFortress())
+				worldMap.SetFortress(point, toolBox.GetFortress());
+			else if (toolBox.IsColony())
+				worldMap.SetColony(point, toolBox.GetColony());
+			else if (toolBox.IsMine())
+				worldMap.SetMine(point, toolBox.GetMine());
+			else if (toolBox.IsPlateform())
+				worldMap.SetPlateform(point, toolBox.GetPlateform());
+			else if (toolBox.IsVisibility())
+				worldMap.SetVisibility(brush, point, toolBox.GetVisibility());
+			worldMap.currentPoint = point;
+			DrawMap();
+		}
+
+		private void menuItemOpenScenario_Click(object sender, System.EventArgs e)
+		{
+			OpenFileDialog dialog = new OpenFileDialog();
+			dialog.Filter = ScenarioFilter;
+			if (dialog.ShowDialog(this) != DialogResult.OK)
+				return;
+			worldMap = OpenScenario(dialog.FileName);
+			// The scenario's rules may hold other levels than the tool box shows.
+			toolBox.SetRules();
+			CreateView(new Point(0, 0));
+		}
+
+		private void menuItemSaveScenario_Click(object sender, System.EventArgs e)
+		{
+			SaveFileDialog dialog = new SaveFileDialog();
+			dialog.Filter = ScenarioFilter;
+			dialog.DefaultExt = CConstant_String.FileExt_Scenario;
+			if (dialog.ShowDialog(this) == DialogResult.OK)
+				SaveScenario(dialog.FileName, worldMap);
+		}
+
+		private const string ScenarioFilter = "Scenario (*" + CConstant_String.FileExt_Scenario + ")|*" + CConstant_String.FileExt_Scenario;
+
+		/// <summary>
+		/// Writes the map and a snapshot of the rules it is drawn with to a scenario file.
+		/// </summary>
+		public static void SaveScenario(string fileName, CWorldMap map)
+		{
+			Scenario scenario = new Scenario();
+			scenario.rules = new SerializableRules();
+			scenario.rules.Save();
+			scenario.map = map;
+			using (FileStream stream = File.Create(fileName))
+				new BinaryFormatter().Serialize(stream, scenario);
+		}
+
+		/// <summary>
+		/// Reads a scenario file: its rules replace the loaded ones, graphics included, and its map
+		/// is returned with its size made the one CIsoLibrary works on.
+		/// </summary>
+		public static CWorldMap OpenScenario(string fileName)
+		{
+			Scenario scenario;
+			using (FileStream stream = File.OpenRead(fileName))
+				scenario = (Scenario)new BinaryFormatter().Deserialize(stream);
+			scenario.rules.Load();
+			CIsoLibrary.MapSize = scenario.map.MapSize;
+			return scenario.map;
 		}
 
 		private void menuItemNewMap_Click(object sender, System.EventArgs e)

@@ -99,7 +99,8 @@ namespace BELLERO.Map
 		
 		public static Point GetS(Point point)
 		{
-			Point newPoint = new Point(point.X, point.Y + 1);
+			// The error marker stays one: a line below (-1,-1) would wrap to the top-right square.
+			Point newPoint = Error(point) ? point : new Point(point.X, point.Y + 1);
 			CheckError(ref newPoint);
 			return newPoint;
 			
@@ -213,8 +214,8 @@ namespace BELLERO.Map
 				pointArray[7] = GetS(point);
 				pointArray[8] = GetSE(point);
 
-				// Ring two is built outward from ring-one points, so an entry derived from a
-				// sentinel point is itself offset from (-1,-1).
+				// Ring two is built outward from ring-one points; a step from a sentinel point
+				// stays off the map.
 				pointArray[9] = GetSW(pointArray[4]);
 				pointArray[10] = GetW(pointArray[4]);
 				pointArray[11] = GetNW(pointArray[4]);
