@@ -25,10 +25,10 @@ namespace BELLERO
 				sReferencePath = sReferencePath.Substring(iCurrent);
 			
 				// get relative pathway back to current directory and add to import path
-				string [] sArray = sReferencePath.Split('\\');
-				// One "..\\" per segment left in the reference path after the shared prefix.
+				string [] sArray = sReferencePath.Split('\\', System.IO.Path.DirectorySeparatorChar);
+				// One parent folder per segment left in the reference path after the shared prefix.
 				for(iCurrent = 0; iCurrent < sArray.Length; iCurrent++)
-					sPath = "..\\" + sPath;
+					sPath = ".." + System.IO.Path.DirectorySeparatorChar + sPath;
 			
 			
 			}

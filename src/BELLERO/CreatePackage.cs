@@ -359,7 +359,7 @@ namespace BELLERO
 						Bitmap CroppedImage = imageT.Clone(CropRect,imageT.PixelFormat);
 
 						string name;
-						name =System.IO.Directory.GetParent(localdir).FullName+@"\";
+						name =System.IO.Directory.GetParent(localdir).FullName+Path.DirectorySeparatorChar;
 						name+=Path.GetFileNameWithoutExtension(localdir)+"_"+i+"_"+j+".gif";
 
 						// Each tile is first written to a temporary GIF beside the source, then

@@ -275,6 +275,12 @@ namespace BELLERO
 		private void menuItemTileImprovment_Click(object sender, System.EventArgs e)
 		{
 			new Forms.CEditor_TileImprovment().ShowDialog(this);
+			// A deleted level leaves squares pointing at it or past it: they are renumbered, then
+			// the tool box offers the new levels and the map is drawn with them.
+			worldMap.CleanDeleted();
+			Rules.ResetDeleted();
+			toolBox.SetRules();
+			DrawMap();
 		}
 
 		private void menuItemAnimationEditor_Click(object sender, System.EventArgs e)

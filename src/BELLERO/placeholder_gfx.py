@@ -1,8 +1,9 @@
 #!/usr/bin/env python3
 """Writes the map editor's blank placeholder graphics beside this file: every file that the
-built-in rules open (Graphics.cs LandscapeGraphics.Default, RulesCode.cs and Graphics.cs *Rules.Default)
-and the tool box icon, in the case the code spells them. Each picture is a plain flat shape so that
-the layers can be told apart on the map; the output is the same on every run.
+built-in rules open (Graphics.cs LandscapeGraphics.Default, RulesCode.cs and Graphics.cs *Rules.Default),
+the tool box icon and the animation editor's preview backgrounds, in the case the code spells them.
+Each picture is a plain flat shape so that the layers can be told apart on the map; the output is the
+same on every run.
 
 Packages (.Gfx_*, Unknown.zip) are zip files of GIF entries, written column by column as
 CreatePackage writes them and CCanvas.SetPictureFile reads them. To add a file, add a row to the
@@ -56,6 +57,8 @@ BUILDINGS = [("Airbase", ["Level1", "Level2"], (192, 192, 192)), ("Harbour", ["L
              ("Outpost", ["Level1", "Level2", "Level3", "Radar"], (205, 133, 63)),
              ("Mines", ["Level1", "Level2", "Level3"], (72, 61, 139)), ("Plateform", ["Level1"], (47, 79, 79))]
 FOG = {0: (0, 0, 0), 1: (64, 64, 64)}  # Unknown, Unseen; Seen stays transparent
+# Backgrounds of the animation editor's 300x300 preview (CAnimationEditor.comboBox1_SelectedIndexChanged).
+BACKDROPS = {"grass": "G", "desert": "D", "plain": "P", "tundra": "T", "ocean": "O", "shallow": "C"}
 
 # Directions from the centre of a 128x64 square to its corners and border middles.
 TOWARDS = {"N": (64, 0), "NE": (96, 16), "E": (127, 32), "SE": (96, 48), "S": (64, 63),
@@ -251,6 +254,20 @@ def main():
     cancel.line((3, 3), (28, 28), (220, 0, 0), 4)
     cancel.line((3, 28), (28, 3), (220, 0, 0), 4)
     write("gfx/Icones/Cancel.gif", cancel.gif())
+
+    for name, letter in BACKDROPS.items():
+        write("gfx/icones/bg_%s.bmp" % name, flat_bmp(300, 300, TERRAIN[letter]))
+
+
+def flat_bmp(width, height, rgb):
+    """An 8-bit BMP of one colour, each line one run per 255 pixels (RLE8)."""
+    line = b"".join(bytes([min(255, width - x), 0]) for x in range(0, width, 255)) + b"\x00\x00"
+    data = line * height + b"\x00\x01"
+    palette = bytes([rgb[2], rgb[1], rgb[0], 0]) + bytes(4 * 255)
+    offset = 14 + 40 + len(palette)
+    return (b"BM" + struct.pack("<IHHI", offset + len(data), 0, 0, offset)
+            + struct.pack("<IiiHHIIiiII", 40, width, height, 1, 8, 1, len(data), 2835, 2835, 256, 0)
+            + palette + data)
 
 
 def farm(rgb):

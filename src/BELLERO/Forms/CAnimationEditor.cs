@@ -1039,6 +1039,10 @@ namespace BELLERO.Forms
 					this.comboBoxFrameFilter.Enabled = this.numericUpDownFrom.Enabled = this.numericUpDownTo.Enabled =  this.buttonSavePackage.Enabled = true;
 					this.animation = new UnitAnimationBuilder();
 					((UnitAnimationBuilder)this.animation).SetPictureFile(filename);
+					// The new animation takes the colour, colour mode and scale that the form shows.
+					animation.UnitColor = buttonColor.BackColor;
+					animation.FactionColored = radioButtonFixedColor.Checked ? UnitAnimation.ColorMode.FixedColor : radioButtonFactionColor.Checked ? UnitAnimation.ColorMode.FactionColor : UnitAnimation.ColorMode.NoFactionColor;
+					animation.ZoomFactor = (UInt16)numericUpDownScale.Value;
 					this.comboBoxNbFrames.DropDownStyle = ComboBoxStyle.DropDownList;
 					this.comboBoxNbFrames.BackColor	  = SystemColors.Window;
 					((UnitAnimationBuilder)animation).PossibleNfOfFrames(ref comboBoxNbFrames);

@@ -2,6 +2,7 @@ using System;
 using System.IO;
 using System.Drawing;
 using System.Drawing.Imaging;//ColorPalette
+using System.Runtime.InteropServices;//Marshal
 using System.Windows.Forms;
 using System.Runtime.Serialization;//SerializationBinder
 using System.Runtime.Serialization.Formatters.Binary;//BinaryFormatter
@@ -193,9 +194,11 @@ namespace BELLERO.Units
         protected UInt16 fps;
 
         /// <summary>
-        /// The stored picture of a frame in one orientation, with the centre of that frame; null
-        /// when there are no frames or the frame is out of range. The picture is returned as
-        /// stored: color and the ColorMode palettes are not applied yet.
+        /// The picture of a frame in one orientation, with the centre of that frame; null when
+        /// there are no frames or the frame is out of range. The stored frame's palette is drawn
+        /// through SmokeAndShadow (index 255 transparent); unless the unit has no faction colour,
+        /// entries 208-223 become sixteen shades, darkest first, of UnitColor (fixed colour) or of
+        /// color (faction colour).
         /// </summary>
         public Bitmap GetFrame(Orientation orientation, UInt16 Frame, Color color, out Point center)
         {
@@ -204,7 +207,31 @@ namespace BELLERO.Units
             {
                 return null;
             }
-            return FrameArray[(int)orientation, Frame];
+            Bitmap frame = FrameArray[(int)orientation, Frame];
+            Color[] palette = SmokeAndShadow(frame.Palette).Entries;
+            if (factionColored != ColorMode.NoFactionColor)
+            {
+                Color unit = factionColored == ColorMode.FixedColor ? unitColor : color;
+                for (int i = 0; i < 16; i++)
+                {
+                    palette[208 + i] = Color.FromArgb(unit.R * (i + 1) / 16, unit.G * (i + 1) / 16, unit.B * (i + 1) / 16);
+                }
+            }
+            // The picture is made in 32 bits, as not every GDI+ draws the alpha of a palette.
+            Rectangle area = new Rectangle(Point.Empty, frame.Size);
+            Bitmap picture = new Bitmap(frame.Width, frame.Height, PixelFormat.Format32bppArgb);
+            BitmapData indexes = frame.LockBits(area, ImageLockMode.ReadOnly, PixelFormat.Format8bppIndexed);
+            BitmapData pixels = picture.LockBits(area, ImageLockMode.WriteOnly, PixelFormat.Format32bppArgb);
+            for (int y = 0; y < area.Height; y++)
+            {
+                for (int x = 0; x < area.Width; x++)
+                {
+                    Marshal.WriteInt32(pixels.Scan0, y * pixels.Stride + 4 * x, palette[Marshal.ReadByte(indexes.Scan0, y * indexes.Stride + x)].ToArgb());
+                }
+            }
+            frame.UnlockBits(indexes);
+            picture.UnlockBits(pixels);
+            return picture;
         }
 
         public static ColorPalette SmokeAndShadow(ColorPalette palette)
@@ -274,7 +301,7 @@ namespace BELLERO.Units
         public bool Save(string FileName)
         {
             Stream stream;
-            if ((stream = File.OpenWrite(FileName)) != null)
+            if ((stream = File.Create(FileName)) != null)
             {
                 UnitAnimationInfo UAnim = new UnitAnimationInfo();
                 UAnim.UnitColor = this.UnitColor;
@@ -439,10 +466,10 @@ namespace BELLERO.Units
                         // drawn on top.
                         gStoryboard.DrawImage(color, DestRect);
 
-                        // Stored offsets are halved before use: an offset of (20,10) moves the
-                        // frame by (10,5) inside its cell.
-                        pTopLeft.X += ((FrameTopLeft[orientation, frame].X) / 2);
-                        pTopLeft.Y += ((FrameTopLeft[orientation, frame].Y) / 2);
+                        // A frame sits in its cell where it sits in the smallest total frame,
+                        // zoomed like the frame.
+                        pTopLeft.X += (FrameTopLeft[orientation, frame].X - TopLeft.X) * ZoomFactor / 100;
+                        pTopLeft.Y += (FrameTopLeft[orientation, frame].Y - TopLeft.Y) * ZoomFactor / 100;
                         DestRect = new Rectangle(pTopLeft.X, pTopLeft.Y, FrameArray[orientation, frame].Size.Width * ZoomFactor / 100, FrameArray[orientation, frame].Size.Height * ZoomFactor / 100);
                         gStoryboard.DrawImage(FrameArray[orientation, frame], DestRect);
                     }
@@ -586,11 +613,68 @@ namespace BELLERO.Units
         }
 
         /// <summary>
-        /// Number of frame in each direction
+        /// Number of frame in each direction. Setting it cuts the picture file: that many columns
+        /// by 8 rows in Orientation order, the cells framed by 1-pixel separators. A frame keeps
+        /// the part of its cell that is not palette index 255 (transparent), FrameTopLeft being
+        /// its place in the cell; TopLeft and FrameSize bound all the frames, InitialFrameSize is
+        /// the cell and the centre starts in its middle.
         /// </summary>
         public override ushort NumberOfFrames
         {
             get { return numberOfFrames; }
+            set
+            {
+                base.NumberOfFrames = value;
+                if (value == 0)
+                {
+                    return;
+                }
+                initialFrameSize = new Size((pictureFile.Width - 1 - value) / value, (pictureFile.Height - 9) / 8);
+                center = new Point(initialFrameSize.Width / 2, initialFrameSize.Height / 2);
+                Rectangle[,] cut = new Rectangle[8, value];
+                Rectangle all = Rectangle.Empty;
+                BitmapData data = pictureFile.LockBits(new Rectangle(Point.Empty, pictureFile.Size), ImageLockMode.ReadOnly, PixelFormat.Format8bppIndexed);
+                for (int orientation = 0; orientation < 8; orientation++)
+                {
+                    for (int frame = 0; frame < value; frame++)
+                    {
+                        Point cell = new Point(1 + frame * (initialFrameSize.Width + 1), 1 + orientation * (initialFrameSize.Height + 1));
+                        int left = initialFrameSize.Width, top = initialFrameSize.Height, right = 0, bottom = 0;
+                        for (int y = 0; y < initialFrameSize.Height; y++)
+                        {
+                            for (int x = 0; x < initialFrameSize.Width; x++)
+                            {
+                                if (Marshal.ReadByte(data.Scan0, (cell.Y + y) * data.Stride + cell.X + x) != 255)
+                                {
+                                    left = Math.Min(left, x);
+                                    top = Math.Min(top, y);
+                                    right = Math.Max(right, x + 1);
+                                    bottom = Math.Max(bottom, y + 1);
+                                }
+                            }
+                        }
+                        // An empty cell keeps one transparent pixel.
+                        Rectangle box = right == 0 ? new Rectangle(0, 0, 1, 1) : Rectangle.FromLTRB(left, top, right, bottom);
+                        if (right != 0)
+                        {
+                            all = all.IsEmpty ? box : Rectangle.Union(all, box);
+                        }
+                        FrameTopLeft[orientation, frame] = box.Location;
+                        box.Offset(cell);
+                        cut[orientation, frame] = box;
+                    }
+                }
+                pictureFile.UnlockBits(data);
+                for (int orientation = 0; orientation < 8; orientation++)
+                {
+                    for (int frame = 0; frame < value; frame++)
+                    {
+                        FrameArray[orientation, frame] = pictureFile.Clone(cut[orientation, frame], PixelFormat.Format8bppIndexed);
+                    }
+                }
+                topLeft = all.Location;
+                frameSize = all.Size;
+            }
         }
     }
 }
