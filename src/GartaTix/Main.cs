@@ -1148,6 +1148,8 @@ namespace GartaTix
                     }
                 }
             }
+            map.maxEnemies = map.ships.Count;
+            map.maxAllies = map.allyShips.Count;
 
             //apply effects if starting in space level
             if (launchType == 0)

@@ -28,7 +28,7 @@ TEXTURES = {
     "Backgrounds": ["Nebula"],
 }
 MODELS = {
-    "Particles/Models": ["Square", "Border", "Blip", "Bolt", "Blast"],
+    "Particles/Models": ["Square", "Border", "Blip", "Bolt", "Blast", "BigBlip"],
     "Ships/Models": ["Archon", "Raider", "Station"],
     "Shields/Models": ["Shield"],
     "Debris/Models": ["Rock"],
@@ -37,7 +37,7 @@ MODELS = {
 FONTS = {"small": 12, "medium": 16, "large": 20, "xLarge": 36}
 MUSIC = ["Wonderland", "Rising Sun", "Deep Space", "Battle"]
 SOUNDS = ["Cursor", "Decision", "powerup", "Explosion", "ArmorHit", "ShieldHit", "equip", "click", "Laser", "Plasma"]
-VOICES = ["Initiation", "Secret Briefing"]
+VOICES = ["Initiation", "Secret Briefing", "Relay Briefing", "Depot Briefing", "Chief Briefing", "Hold Briefing"]
 
 # name: (width, height, (r, g, b, a)); others are 32 x 32 in their folder's colour
 FOLDER_COLOURS = {"System/Buttons": (200, 200, 200, 255), "System/Faces": (120, 120, 140, 255),
@@ -60,7 +60,7 @@ SIZES = {
 }
 # folder or name: half the edge of the box; Border spans 0..1 (the map scales and places it)
 MODEL_SIZES = {"Particles/Models": 1, "Blip": 2, "Bolt": 2, "Blast": 5, "Ships/Models": 12, "Station": 50,
-               "Shields/Models": 16, "Debris/Models": 8, "System/Models": 4}
+               "Shields/Models": 16, "Debris/Models": 8, "System/Models": 4, "BigBlip": 8}
 
 
 def write(path, data):

@@ -158,10 +158,20 @@ namespace GartaTix
                     spaceStation = new SpaceStation(reader.ReadLine());
                     spaceStation.pos = new Vector3(int.Parse(reader.ReadLine(), CultureInfo.InvariantCulture), 0, int.Parse(reader.ReadLine(), CultureInfo.InvariantCulture));
                 }
+                // A point to reach (X, Z) or an enemy ship to destroy (name, X, Z), both mission goals.
+                if (line == "#Waypoint")
+                {
+                    wayPoints.Add(new Waypoint(new Vector3(int.Parse(reader.ReadLine(), CultureInfo.InvariantCulture), 0, int.Parse(reader.ReadLine(), CultureInfo.InvariantCulture))));
+                }
+                if (line == "#Target")
+                {
+                    ships.Add(new EnemyShip(reader.ReadLine()));
+                    ships[ships.Count - 1].pos = new Vector3(int.Parse(reader.ReadLine(), CultureInfo.InvariantCulture), 0, int.Parse(reader.ReadLine(), CultureInfo.InvariantCulture));
+                    wayPoints.Add(new Waypoint(ships[ships.Count - 1]));
+                }
             }
             reader.Close();
-            // Counts taken here are of the live lists, which the file sections never fill, so they
-            // stay at their starting sizes.
+            // Mission ships are added by Main.Launch, which counts the ship lists again.
             maxAllies = allyShips.Count;
             maxEnemies = ships.Count;
             maxWayPoints = wayPoints.Count;
