@@ -61,7 +61,8 @@ public class FlightTests
         EnemyShip boss = game.map.ships.Single(e => e.isBoss);
         Assert.Equal(2, game.map.ships.Count(e => !e.isBoss));
         Assert.Equal(2, game.map.allyShips.Count);
-        Assert.Equal(2 * game.map.ships.First(e => !e.isBoss).maxArmor, boss.maxArmor);
+        EnemyShip chief = new EnemyShip("Raider Chief");
+        Assert.Equal(2 * (int)(chief.maxArmor * (1 + chief.percentChange * boss.level)), boss.maxArmor);
         Assert.Equal(24, boss.collision.Radius);
         Assert.Equal(3, game.map.maxEnemies);
         Assert.Equal(2, game.map.maxAllies);
