@@ -199,6 +199,7 @@ namespace GartaTix
             //give player a ship
             ships.Add(new Ship("Archon F-100"));
             storeShips.Add(new Ship("Archon F-100"));
+            storeShips.Add(new Ship("Vanguard V-200"));
 
             //load a temp ship
             playerShip = new Ship("Archon F-100");
@@ -468,10 +469,11 @@ namespace GartaTix
 
                                     //load next map
                                     Launch(player.pos, 1);
+                                    player.Update(map.counters, playerShip);
 
                                     //set menu state
                                     currentState = CurrentState.Menu;
-                                    menu = new Menu(system.menuTex, system.sector);
+                                    menu.texMainPath = system.menuTex; menu.sector = system.sector;
                                     LoadShips();
 
                                     //play bgm
@@ -483,6 +485,7 @@ namespace GartaTix
                                     // sends the cursor back to the first title row, so the game
                                     // never continues from a half-loaded state.
                                     LoadContent();
+                                    currentState = CurrentState.Title;
                                     title.timer = title.clickDelay;
                                     title.pos.Y = 0; //Title screen with sanity issues...
                                 }
@@ -721,15 +724,15 @@ namespace GartaTix
                 {
                     if (keyState.IsKeyDown(Keys.Enter) || padState.IsButtonDown(Buttons.A))
                     {
-                        // The mission at the cursor row has its timer and points reset, and then
+                        // The chosen mission has its timer and points reset, and then
                         // exactly one mission is activated by matching the menu's chosen name. An
                         // empty or unmatched choice leaves none active.
                         if (menu.currentState == Menu.CurrentState.MissionSelect && menu.layer == 1)
                         {
-                            missions[(int)menu.pos[0].Y].hours = 0;
-                            missions[(int)menu.pos[0].Y].minutes = 0;
-                            missions[(int)menu.pos[0].Y].seconds = 0;
-                            missions[(int)menu.pos[0].Y].currentPoints = 0;
+                            missions[GetMission(menu.missionChoice)].hours = 0;
+                            missions[GetMission(menu.missionChoice)].minutes = 0;
+                            missions[GetMission(menu.missionChoice)].seconds = 0;
+                            missions[GetMission(menu.missionChoice)].currentPoints = 0;
                             sound.StopBriefing();
                             sound.UnSoftenMusic();
                             //set active mission

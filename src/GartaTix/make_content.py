@@ -37,7 +37,7 @@ MODELS = {
 FONTS = {"small": 12, "medium": 16, "large": 20, "xLarge": 36}
 MUSIC = ["Wonderland", "Rising Sun", "Deep Space", "Battle"]
 SOUNDS = ["Cursor", "Decision", "powerup", "Explosion", "ArmorHit", "ShieldHit", "equip", "click", "Laser", "Plasma"]
-VOICES = ["Initiation", "Secret Briefing"]
+VOICES = ["Initiation", "Secret Briefing", "Defence Briefing"]
 
 # name: (width, height, (r, g, b, a)); others are 32 x 32 in their folder's colour
 FOLDER_COLOURS = {"System/Buttons": (200, 200, 200, 255), "System/Faces": (120, 120, 140, 255),

@@ -722,6 +722,7 @@ namespace SpaceAdventure
                         if (layer == 1 && timer == 0 && system.credits >= abilities[(int)pos[0].Y].cost)
                         {
                             abilities[(int)pos[0].Y].isBought = true;
+                            system.credits -= abilities[(int)pos[0].Y].cost;
                             layer = 0;
                         }
                         #endregion

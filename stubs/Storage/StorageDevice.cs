@@ -2,7 +2,9 @@
 // have. The one device is a folder on disk: each container is a folder named after it under
 // <local application data>/SavedGames, so saves and achievements stay across restarts. The
 // asynchronous calls finish at once and hand back a completed result whose wait handle is set.
+// Disposing a container closes the files it opened, left open or not.
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Threading.Tasks;
 
@@ -42,6 +44,7 @@ namespace Microsoft.Xna.Framework.Storage
     public class StorageContainer : IDisposable
     {
         readonly string root;
+        readonly List<Stream> opened = new List<Stream>();
 
         public string DisplayName { get; private set; }
 
@@ -59,11 +62,16 @@ namespace Microsoft.Xna.Framework.Storage
 
         public Stream OpenFile(string file, FileMode mode)
         {
-            return File.Open(Path.Combine(root, file), mode);
+            Stream stream = File.Open(Path.Combine(root, file), mode);
+            opened.Add(stream);
+            return stream;
         }
 
         public void Dispose()
         {
+            foreach (Stream stream in opened)
+                stream.Dispose();
+            opened.Clear();
         }
     }
 }

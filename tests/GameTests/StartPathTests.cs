@@ -29,6 +29,7 @@ public class StartPathTests
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", saves);
         // Not disposed after the test: disposing a game shuts MonoGame's audio for the process.
         game = new Main();
+        GameDriver.Started.Add(game);
         Frames(3);
     }
 
