@@ -84,7 +84,7 @@ public abstract class GameDriver
 
     /// <summary>
     /// A new game on Rookie; the Secret Mission is won with Right Ctrl, which relaunches the ship
-    /// on Sol; put beside Sol Station, inside its dock sphere, the ship docks on A.
+    /// on Sol after its ending scenes; put beside Sol Station, inside its dock sphere, the ship docks on A.
     /// </summary>
     protected void DockAtSolStation()
     {
@@ -94,8 +94,12 @@ public abstract class GameDriver
         for (int i = 0; i < 10 && game.scene.handle != null; i++)
             Press(Keys.Space);
         Step(16, Keys.RightControl);
-        for (int i = 0; i < 110; i++)
-            Step(16);
+        for (int i = 0; i < 30 && game.scene.handle != null; i++)
+        {
+            for (int j = 0; j < 10; j++)
+                Step(16);
+            Press(Keys.Space);
+        }
         game.playerShip.pos = game.map.spaceStation.pos + new Vector3(0, 0, 90);
         Step(16);
         Press(Keys.A);
@@ -148,9 +152,10 @@ public class StationMenuTests : GameDriver
             mission.seconds = 5000;
         Open(1);
 
-        // Sector 0 at rank 1: Secret Mission and Sol Defence; Outpost Patrol is in sector 1.
-        Press(Keys.Down, Keys.Down);
-        Assert.Equal(1, game.menu.pos[0].Y);
+        // Sector 0 at rank 1: Secret Mission, the four sorties and Sol Defence, the last row;
+        // Outpost Patrol is in sector 1.
+        Press(Keys.Down, Keys.Down, Keys.Down, Keys.Down, Keys.Down, Keys.Down);
+        Assert.Equal(5, game.menu.pos[0].Y);
         Press(Keys.Enter);
         Look();
         Assert.Equal("Sol Defence", game.menu.missionChoice);
