@@ -1,7 +1,5 @@
 using System;
-using System.Collections.Generic;
 using System.IO;
-using System.Reflection;
 using GartaTix;
 using Microsoft.Xna.Framework.Input;
 using Xunit;
@@ -12,30 +10,16 @@ using Xunit;
 /// Runs the game itself, frame by frame, in a real window (under Xvfb in CI) on the shipped Data/,
 /// with keys put into MonoGame's keyboard state the way its SDL platform does.
 /// </summary>
-public class StartPathTests
+public class StartPathTests : GameDriver
 {
-    static readonly MethodInfo SetKeys = typeof(Keyboard).GetMethod("SetKeys", BindingFlags.NonPublic | BindingFlags.Static);
-    readonly Main game;
-
     public StartPathTests()
     {
-        string dir = AppContext.BaseDirectory;
-        while (!Directory.Exists(Path.Combine(dir, "src/GartaTix/Data")))
-            dir = Path.GetDirectoryName(dir);
-        Directory.SetCurrentDirectory(Path.Combine(dir, "src/GartaTix"));
-        string saves = Path.Combine(Path.GetTempPath(), "GameTests");
-        if (Directory.Exists(saves))
-            Directory.Delete(saves, true);
-        Environment.SetEnvironmentVariable("XDG_DATA_HOME", saves);
-        // Not disposed after the test: disposing a game shuts MonoGame's audio for the process.
-        game = new Main();
-        GameDriver.Started.Add(game);
         Frames(3);
     }
 
     void Frames(int count, params Keys[] keys)
     {
-        SetKeys.Invoke(null, new object[] { new List<Keys>(keys) });
+        Keep(keys);
         for (int i = 0; i < count; i++)
             game.RunOneFrame();
     }
