@@ -1,5 +1,4 @@
 using System;
-using System.Collections.Generic;
 using System.IO;
 using System.Reflection;
 using GartaTix;
@@ -13,8 +12,6 @@ using Microsoft.Xna.Framework.Input;
 /// </summary>
 static class Play
 {
-    static readonly MethodInfo SetKeys = typeof(Keyboard).GetMethod("SetKeys", BindingFlags.NonPublic | BindingFlags.Static);
-    static readonly MethodInfo UpdateGame = typeof(Game).GetMethod("Update", BindingFlags.NonPublic | BindingFlags.Instance);
     static readonly MethodInfo LoadContent = typeof(Main).GetMethod("LoadContent", BindingFlags.NonPublic | BindingFlags.Instance);
     static Main game;
     static TimeSpan total;
@@ -28,11 +25,7 @@ static class Play
         {
             if (game == null)
             {
-                string dir = AppContext.BaseDirectory;
-                while (!Directory.Exists(Path.Combine(dir, "src/GartaTix/Data")))
-                    dir = Path.GetDirectoryName(dir);
-                Directory.SetCurrentDirectory(Path.Combine(dir, "src/GartaTix"));
-                Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(Path.GetTempPath(), "GameTests"));
+                GameDriver.UseShippedData();
                 game = new Main();
                 game.RunOneFrame();
             }
@@ -60,7 +53,7 @@ static class Play
     /// <summary>Holds the given keys down, and no others.</summary>
     public static void Hold(params Keys[] keys)
     {
-        SetKeys.Invoke(null, new object[] { new List<Keys>(keys) });
+        GameDriver.Keep(keys);
     }
 
     public static void Frames(int count, params Keys[] keys)
@@ -69,7 +62,7 @@ static class Play
         for (int i = 0; i < count; i++)
         {
             total += TimeSpan.FromMilliseconds(16);
-            UpdateGame.Invoke(game, new object[] { new GameTime(total, TimeSpan.FromMilliseconds(16)) });
+            GameDriver.Update(game, total, 16);
         }
         Hold();
     }

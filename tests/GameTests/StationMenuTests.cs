@@ -27,6 +27,13 @@ public abstract class GameDriver
 
     protected GameDriver()
     {
+        UseShippedData();
+        Start();
+    }
+
+    /// <summary>Works in the game's folder, on its Data/, with saves in a fresh temp folder.</summary>
+    internal static void UseShippedData()
+    {
         string dir = AppContext.BaseDirectory;
         while (!Directory.Exists(Path.Combine(dir, "src/GartaTix/Data")))
             dir = Path.GetDirectoryName(dir);
@@ -35,7 +42,6 @@ public abstract class GameDriver
         if (Directory.Exists(saves))
             Directory.Delete(saves, true);
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", saves);
-        Start();
     }
 
     /// <summary>Starts the game as its player does; what was saved before stays on disk.</summary>
@@ -47,7 +53,7 @@ public abstract class GameDriver
         Look();
     }
 
-    protected static void Keep(params Keys[] keys)
+    internal static void Keep(params Keys[] keys)
     {
         SetKeys.Invoke(null, new object[] { new List<Keys>(keys) });
     }
@@ -56,6 +62,12 @@ public abstract class GameDriver
     {
         Keep(keys);
         total += TimeSpan.FromMilliseconds(milliseconds);
+        Update(game, total, milliseconds);
+    }
+
+    /// <summary>Runs the game's own Update for a step of the given length ending at total.</summary>
+    internal static void Update(Game game, TimeSpan total, int milliseconds)
+    {
         UpdateGame.Invoke(game, new object[] { new GameTime(total, TimeSpan.FromMilliseconds(milliseconds)) });
     }
 
