@@ -5,6 +5,9 @@ cd "$(dirname "$0")"
 
 # Scanner window (Visual Basic, WPF): built only, WPF does not run on Linux.
 dotnet build src/App.vbproj -nologo -v q
+# Its start page, as the generated code names it, must be a resource of App.exe.
+page=$(sed -n 's/.*StartupUri = New System.Uri("\([^"]*\)".*/\1/p' src/obj/Debug/net48/BELLERO/Application.g.vb)
+strings -el src/obj/Debug/net48/App.g.resources | grep -qix "${page%.xaml}.baml" || { echo "start page $page is not in App.exe"; exit 1; }
 
 # Space game (MonoGame): the game with its placeholder content, then its tests, which run the game
 # in a virtual display with the sound going nowhere.
