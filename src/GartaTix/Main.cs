@@ -571,7 +571,8 @@ namespace GartaTix
                             // Each ending-scene handle, once its scene has finished, unlocks its
                             // story effect. Sol_0_ED moves the player to sector 18,2 and
                             // relaunches. The other chapters raise the warp distance one step at a
-                            // time from 2 to 8 and mark their achievement.
+                            // time from 2 to 8 and mark their achievement. Sol_2_ED ends the story:
+                            // the end credits roll, then the station menu, with New Game Plus.
                             if (scene.handle == "Sol_0_ED" && scene.end) { galaxy.pos = new Point(18, 2); galaxy.hasExplored[18, 2] = true; scene = new Scene("Stranded"); Launch(Vector3.Zero, 0); achievementHandler.GetAchievement("Frayed Wires", achievements).variable = 1; } //init sol force id
                             if (scene.handle == "Nova_9_ED" && scene.end) { galaxy.warpDistance = 2; achievementHandler.GetAchievement("Neutral Space", achievements).variable = 1; } //heal galaxy warp range
                             if (scene.handle == "Boran_9_ED" && scene.end) { galaxy.warpDistance = 3; achievementHandler.GetAchievement("Annoying Thorn", achievements).variable = 1; } //heal galaxy warp range
@@ -580,7 +581,7 @@ namespace GartaTix
                             if (scene.handle == "Althud_9_ED" && scene.end) { galaxy.warpDistance = 6; achievementHandler.GetAchievement("Giving In", achievements).variable = 1; } //heal galaxy warp range
                             if (scene.handle == "Tekka_9_ED" && scene.end) { galaxy.warpDistance = 7; achievementHandler.GetAchievement("Thanotos", achievements).variable = 1; } //heal galaxy warp range
                             if (scene.handle == "Trixan_9_ED" && scene.end) { galaxy.warpDistance = 8; achievementHandler.GetAchievement("Last Stand", achievements).variable = 1; } //heal galaxy warp range
-                            if (scene.handle == "Sol_2_ED" && scene.end) { galaxy.warpDistance = 8; achievementHandler.GetAchievement("For Freedom!", achievements).variable = 1; } //end
+                            if (scene.handle == "Sol_2_ED" && scene.end) { galaxy.warpDistance = 8; achievementHandler.GetAchievement("For Freedom!", achievements).variable = 1; LoadCredits(1); } //end
 
                             //kill scene
                             if (scene.end)

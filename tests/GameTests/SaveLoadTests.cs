@@ -94,11 +94,37 @@ public class SaveLoadTests : GameDriver
     }
 
     [Fact]
-    public void NewGamePlusIsOfferedOnceUnlockedAndAcceptStartsWith250000Credits()
+    public void NewGamePlusIsUnlockedByTheStorysEndCreditsAndAcceptStartsWith250000Credits()
     {
-        game.achievementHandler.GetAchievement("New Game Plus", game.achievements).isUnlocked = true;
-        game.achievementHandler.Save(null, ref game.container, game.achievements);
+        // Sol Defence, won and its ending Sol_2_ED read, rolls the end credits; after them the
+        // station menu shows, New Game Plus unlocked, and Data Save stores the medal.
+        DockAtSolStation();
+        Open(1);
+        Press(Keys.Down, Keys.Down, Keys.Down, Keys.Down, Keys.Down, Keys.Down, Keys.Enter, Keys.Enter, Keys.Escape);
+        Open(3);
+        for (int i = 0; i < 110; i++)
+            Step(16);
+        Step(16, Keys.RightControl);
+        for (int i = 0; i < 10 && Main.currentState == Main.CurrentState.Explore; i++)
+        {
+            for (int j = 0; j < 10; j++)
+                Step(16);
+            Press(Keys.Space);
+        }
+        Assert.Equal(Main.CurrentState.Credits, Main.currentState);
+        Assert.Equal(8, game.galaxy.warpDistance);
+        Step(500);
+        Step(500);
+        Press(Keys.Space);
+        Look();
+        Assert.Equal(Main.CurrentState.Menu, Main.currentState);
+        Assert.Equal(Menu.CurrentState.Hub, game.menu.currentState);
+        Assert.True(game.achievementHandler.GetAchievement("New Game Plus", game.achievements).isUnlocked);
+        Assert.True(game.achievementHandler.GetAchievement("For Freedom!", game.achievements).isUnlocked);
+        Open(8);
+        Press(Keys.Enter);
 
+        Start();
         Press(Keys.Space, Keys.Enter);
         Look();
         Assert.Equal(Title.CurrentState.NewGamePlus, game.title.currentState);
