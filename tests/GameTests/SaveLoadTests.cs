@@ -104,13 +104,7 @@ public class SaveLoadTests : GameDriver
         Open(3);
         for (int i = 0; i < 110; i++)
             Step(16);
-        Step(16, Keys.RightControl);
-        for (int i = 0; i < 10 && Main.currentState == Main.CurrentState.Explore; i++)
-        {
-            for (int j = 0; j < 10; j++)
-                Step(16);
-            Press(Keys.Space);
-        }
+        WinTheMission();
         Assert.Equal(Main.CurrentState.Credits, Main.currentState);
         Assert.Equal(8, game.galaxy.warpDistance);
         Step(500);

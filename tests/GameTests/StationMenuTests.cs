@@ -105,6 +105,17 @@ public abstract class GameDriver
             Step(16);
         for (int i = 0; i < 10 && game.scene.handle != null; i++)
             Press(Keys.Space);
+        WinTheMission();
+        game.playerShip.pos = game.map.spaceStation.pos + new Vector3(0, 0, 90);
+        Step(16);
+        Press(Keys.A);
+        Assert.Equal(Main.CurrentState.Menu, Main.currentState);
+        Assert.Equal("Sol Station", game.map.spaceStation.name);
+    }
+
+    /// <summary>Wins the active mission with Right Ctrl and reads its ending scenes with Space.</summary>
+    protected void WinTheMission()
+    {
         Step(16, Keys.RightControl);
         for (int i = 0; i < 30 && game.scene.handle != null; i++)
         {
@@ -112,11 +123,6 @@ public abstract class GameDriver
                 Step(16);
             Press(Keys.Space);
         }
-        game.playerShip.pos = game.map.spaceStation.pos + new Vector3(0, 0, 90);
-        Step(16);
-        Press(Keys.A);
-        Assert.Equal(Main.CurrentState.Menu, Main.currentState);
-        Assert.Equal("Sol Station", game.map.spaceStation.name);
     }
 
     /// <summary>Moves the hub cursor down to a row and opens it.</summary>
