@@ -53,6 +53,8 @@ Public Class MainWindow
             Next
             result = sb.ToString
         Catch ex As Exception
+        Finally
+            If fs IsNot Nothing Then fs.Close()
         End Try
 
         Return result
@@ -342,10 +344,11 @@ Public Class MainWindow
             blacklist = My.Computer.FileSystem.ReadAllText("MDL_iplist.txt")
         End If
 
-        ' Compare active connections against blacklist
+        ' Compare active connections against blacklist: the file lists addresses separated by
+        ' spaces, commas, semicolons or line breaks, and only a whole address matches.
         For Each activeTcpConnection As TcpConnectionInformation In listOfConnections
 
-            If blacklist.Contains(activeTcpConnection.RemoteEndPoint.Address.ToString) Then
+            If blacklist.Split(New Char() {" "c, ","c, ";"c, ControlChars.Tab, ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries).Contains(activeTcpConnection.RemoteEndPoint.Address.ToString) Then
                 ' No line break is written here. The flag becomes a prefix of the connection line
                 ' written just below.
                 TextBox2.AppendText("Remote IP blacklisted! ")
@@ -906,14 +909,29 @@ Public Class MainWindow
     End Function
 
 
+    ' Files of a folder and of its subfolders. A folder that can't be read, and what it holds, is
+    ' left out, so one locked subfolder does not stop the scan.
+    Public Function readablefilesList(ByVal folder As String) As List(Of String)
+        Dim files As New List(Of String)
+        Try
+            files.AddRange(Directory.GetFiles(folder))
+            For Each subfolder As String In Directory.GetDirectories(folder)
+                files.AddRange(readablefilesList(subfolder))
+            Next
+        Catch ex As UnauthorizedAccessException
+        End Try
+        Return files
+    End Function
+
+
     ' Search for very big TEMP size and stray executables
     Public Function tempfilesCheck() As Integer
         Dim tempsize As Integer = 0
 
         TextBox2.AppendText(ControlChars.CrLf & "==== TEMP folder state and executables ====" & ControlChars.CrLf)
 
-        ' Files in all subdirectories of TEMP are counted, and the alert needs more than 1500.
-        Dim Filescount As String() = Directory.GetFiles(Environment.ExpandEnvironmentVariables("%TEMP%"), "*.*", SearchOption.AllDirectories)
+        ' Files in all readable subdirectories of TEMP are counted, and the alert needs more than 1500.
+        Dim Filescount As String() = readablefilesList(Environment.ExpandEnvironmentVariables("%TEMP%")).ToArray
         TextBox2.AppendText("Total number of files in TEMP folder: " & Filescount.Count & ControlChars.CrLf)
 
         If Filescount.Count > 1500 Then
@@ -981,7 +999,7 @@ Public Class MainWindow
 
         ' Newer systems are listed through the task scheduler COM service. Older ones fall back to
         ' the .job files under %WINDIR%\Tasks.
-        If My.Computer.Info.OSVersion >= "6.0" Then
+        If New Version(My.Computer.Info.OSVersion) >= New Version(6, 0) Then
             Dim service = CreateObject("Schedule.Service")
             service.connect()
             Dim rootFolder = service.getfolder("\")
