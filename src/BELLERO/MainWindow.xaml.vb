@@ -33,7 +33,7 @@ Public Class MainWindow
     ' Compute MD5 hash for files
     Public Function computemd5(ByVal filepath As String) As String
         Dim MD5 As MD5CryptoServiceProvider
-        Dim fs As FileStream
+        Dim fs As FileStream = Nothing
         Dim filehash() As Byte
         ' Any failure, such as a missing, locked or unreadable file, leaves the literal "null" as
         ' the result. That matches no known hash, so callers treat an unreadable file as unknown.
