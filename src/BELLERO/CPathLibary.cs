@@ -10,14 +10,19 @@ namespace BELLERO
 
 		/// <summary>
 		/// Relative path from the reference folder to sPath, using backslash separators. The common
-		/// prefix is compared character by character, not by folder name.
+		/// prefix is taken by whole folder names.
 		/// </summary>
 		public static string GetRelativePath(string sPath, string sReferencePath)
 		{
 			// get current index
 			int iCurrent = 0;
+			char [] separators = { '\\', System.IO.Path.DirectorySeparatorChar };
 			while(iCurrent < sPath.Length  && iCurrent < sReferencePath.Length &&sPath[iCurrent] == sReferencePath[iCurrent])
 				iCurrent++;
+			// A prefix that stops inside a folder name goes back to the start of that name.
+			if((iCurrent < sPath.Length && Array.IndexOf(separators, sPath[iCurrent]) < 0) || (iCurrent < sReferencePath.Length && Array.IndexOf(separators, sReferencePath[iCurrent]) < 0))
+				while(iCurrent > 0 && Array.IndexOf(separators, sPath[iCurrent - 1]) < 0)
+					iCurrent--;
 		
 			sPath = sPath.Substring(iCurrent);
 			if(iCurrent < sReferencePath.Length)
@@ -25,7 +30,7 @@ namespace BELLERO
 				sReferencePath = sReferencePath.Substring(iCurrent);
 			
 				// get relative pathway back to current directory and add to import path
-				string [] sArray = sReferencePath.Split('\\', System.IO.Path.DirectorySeparatorChar);
+				string [] sArray = sReferencePath.Split(separators);
 				// One parent folder per segment left in the reference path after the shared prefix.
 				for(iCurrent = 0; iCurrent < sArray.Length; iCurrent++)
 					sPath = ".." + System.IO.Path.DirectorySeparatorChar + sPath;

@@ -43,6 +43,7 @@ namespace BELLERO
 								TilesArray[Row, Col] = pictureFile.Clone(rectRegion, pictureFile.PixelFormat);
 							}
 						}
+						pictureFile.Dispose();
 					}
 					else
 					{

@@ -321,17 +321,12 @@ namespace BELLERO
 
 				string localdir = openB.FileName;
 
-				//create package
-				ZipOutputStream package = new  ZipOutputStream(File.Create(Path.ChangeExtension(localdir,FileExtension)));
-				package.SetLevel(6);
-
 				Bitmap imageT = new Bitmap(localdir);
 
 				if(imageT.PixelFormat != System.Drawing.Imaging.PixelFormat.Format8bppIndexed)
 				{
 					MessageBox.Show(this,"The file must be 8 bytes per pixel indexed (i.e. 256 colors)","Error");
 					imageT.Dispose();
-					package.Close();
 					return;
 				}
 
@@ -342,9 +337,12 @@ namespace BELLERO
 				{
 					MessageBox.Show(this,"The size of the file doesn't match the selected type", "Error");
 					imageT.Dispose();
-					package.Close();
 					return;
 				}
+
+				//create package, once the picture is known to fit it
+				ZipOutputStream package = new  ZipOutputStream(File.Create(Path.ChangeExtension(localdir,FileExtension)));
+				package.SetLevel(6);
 
 				// With nothing selected all sizes are zero, but the button stays disabled until a
 				// radio button sets them.
@@ -365,6 +363,7 @@ namespace BELLERO
 						// Each tile is first written to a temporary GIF beside the source, then
 						// read back as the bytes of the zip entry, and is deleted afterwards.
 						CroppedImage.Save(name,imageT.RawFormat);
+						CroppedImage.Dispose();
 
 						FileStream fs = File.OpenRead(name);
 						// The checked cast makes an oversized file throw rather than wrap.
@@ -402,16 +401,16 @@ namespace BELLERO
 		}
 
 		/// <summary>
-		/// This handler changes the grid and tile size but leaves FileExtension as it was, so the
-		/// package takes the extension of the type picked before.
+		/// This second fortification item makes the package that its label names.
 		/// </summary>
 		private void radioButton1_CheckedChanged(object sender, System.EventArgs e)
 		{
 			iLine = 4;
-			iColumn = 5;
+			iColumn = 2;
 			iTileWidth = 128;
-			iTileHeight = 64;
+			iTileHeight = 82;
 			this.buttonSelectFile.Enabled = true;
+			FileExtension = ".Gfx_Fortification";
 		}
 	}
 }

@@ -201,6 +201,8 @@ namespace BELLERO
 				g.DrawRectangle(red,ViewPoint.X/factorX*2,ViewPoint.Y/factorY,ViewSize.Width/factorX-dif,ViewSize.Height/factorY);
 				g.DrawRectangle(red,-1,ViewPoint.Y/factorY,dif,ViewSize.Height/factorY);
 			}
+			red.Dispose();
+			g.Dispose();
 		}
 
 		private void menuItemClose_Click(object sender, System.EventArgs e)

@@ -261,7 +261,7 @@ namespace BELLERO
 			BgTundraGrasslandCoast 	= BI_FolderTerrainBackground + BI_BgTundraGrasslandCoast; 
 
 			//++ Relief and vegetation ++
-			ProgressWindow.progressBar.Maximum+=30;
+			ProgressWindow.progressBar.Maximum+=39;
 			RvHills_Grassland				= BI_FolderTerrainReliefVegetation + BI_RvHills_Grassland;
 			RvHills_Tundra					= BI_FolderTerrainReliefVegetation + BI_RvHills_Tundra;
 			RvHills_Desert					= BI_FolderTerrainReliefVegetation + BI_RvHills_Desert;

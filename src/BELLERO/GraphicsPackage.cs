@@ -60,9 +60,10 @@ namespace BELLERO
 					}
 				}
 
-				// The memory stream is closed straight after the Bitmap is built from it.
+				// The Bitmap is read from the start of the memory stream, which stays open for as
+				// long as the Bitmap lives.
+				memStream.Position = 0;
 				Bitmap bitmap = new Bitmap(memStream);
-				memStream.Close();
 
 				return bitmap;
 			}

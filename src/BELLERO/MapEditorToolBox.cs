@@ -991,6 +991,7 @@ namespace BELLERO
 					// the canvas tiles are left untouched.
 					Graphics graphic = Graphics.FromImage(checkBox.Image);
 					graphic.DrawImage(cancelBitmap, 12, 0);
+					graphic.Dispose();
 				}
 			}
 		}

@@ -45,7 +45,7 @@ namespace EditorTests
             editor.Close();
 
             UnitAnimation tank = new UnitAnimation();
-            tank.Load(saved);
+            Assert.True(tank.Load(saved));
             Assert.Equal("Tank", tank.Name);
             // The colour mode and scale that the form showed.
             Assert.Equal(UnitAnimation.ColorMode.FactionColor, tank.FactionColored);
@@ -67,8 +67,11 @@ namespace EditorTests
         [Fact]
         public void AStoryboardPutsEachFrameInItsCell()
         {
-            string folder = User.Folder(), sheet = Path.Combine(folder, "tank.bmp"), storyboard = Path.Combine(folder, "storyboard.bmp");
+            // Saved from the sheet's folder into one whose name begins with that folder's name.
+            string folder = User.Folder(), sheet = Path.Combine(folder, "tank.bmp"), storyboard = Path.Combine(folder + "-boards", "storyboard.bmp");
             Sheet((o, f, x, y) => 10 * o + f + 1).Save(sheet, ImageFormat.Bmp);
+            Directory.CreateDirectory(folder + "-boards");
+            Directory.SetCurrentDirectory(folder);
             UnitAnimationBuilder tank = new UnitAnimationBuilder();
             tank.SetPictureFile(sheet);
             tank.NumberOfFrames = 3;

@@ -18,12 +18,7 @@ namespace EditorTests
             // 4x4 hills of 128x72, each of the palette entry 4 * column + row + 1.
             string sheet = Path.Combine(User.Folder(), "hills.gif");
             User.Indexed(512, 288, (x, y) => 4 * (x / 128) + y / 72 + 1).Save(sheet, ImageFormat.Gif);
-            CreatePackage tool = new CreatePackage();
-            tool.Show();
-            User.Find<RadioButton>(tool, "radioButtonHills").Checked = true;
-            User.Expect(User.File(sheet), User.Ok);
-            User.Find<Button>(tool, "buttonSelectFile").PerformClick();
-            tool.Close();
+            Create("radioButtonHills", sheet);
 
             new ProgressWindow();
             CReliefCanvas canvas = new CReliefCanvas();
@@ -41,16 +36,33 @@ namespace EditorTests
         {
             string sheet = Path.Combine(User.Folder(), "roads.gif");
             User.Indexed(512, 288, (x, y) => 1).Save(sheet, ImageFormat.Gif);
+            Create("radioButtonRoads", sheet);
+
+            // The size is checked before the package is made.
+            Assert.False(File.Exists(Path.ChangeExtension(sheet, ".Gfx_Road")));
+        }
+
+        [Fact]
+        public void TheSecondFortificationItemWritesAFortificationPackage()
+        {
+            // Its label, like the first one's: 2x4 tiles of 128x82.
+            string sheet = Path.Combine(User.Folder(), "walls.gif");
+            User.Indexed(256, 328, (x, y) => 1).Save(sheet, ImageFormat.Gif);
+            Create("radioButton1", sheet);
+
+            using (ZipFile package = new ZipFile(Path.ChangeExtension(sheet, ".Gfx_Fortification")))
+                Assert.Equal(8, package.Count);
+        }
+
+        /// <summary>The kind is picked, then the sheet, and the message that follows is closed.</summary>
+        static void Create(string kind, string sheet)
+        {
             CreatePackage tool = new CreatePackage();
             tool.Show();
-            User.Find<RadioButton>(tool, "radioButtonRoads").Checked = true;
+            User.Find<RadioButton>(tool, kind).Checked = true;
             User.Expect(User.File(sheet), User.Ok);
             User.Find<Button>(tool, "buttonSelectFile").PerformClick();
             tool.Close();
-
-            // The package is made before the size is checked, and stays empty.
-            using (ZipFile package = new ZipFile(Path.ChangeExtension(sheet, ".Gfx_Road")))
-                Assert.Equal(0, package.Count);
         }
     }
 }

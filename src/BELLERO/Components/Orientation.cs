@@ -101,6 +101,7 @@ namespace BELLERO.Components
             selected = CurrentOrientation == Units.UnitAnimation.Orientation.NE;
             break;
         }
+        pen.Dispose();
         if (!selected)
         {
           pen = new Pen(Color.Black, 2);
@@ -124,6 +125,7 @@ namespace BELLERO.Components
         SolidBrush drawBrush = new SolidBrush(Color.Blue);
         if (selected)
         {
+          drawBrush.Dispose();
           drawBrush = new SolidBrush(Color.Red);
         }
         // A 40-pixel-wide box centred on textPoint, so short and two-letter labels both stay
@@ -132,11 +134,17 @@ namespace BELLERO.Components
         StringFormat drawFormat = new StringFormat();
         drawFormat.Alignment = StringAlignment.Center;
         g.DrawString(value, drawFont, drawBrush, textRectangle, drawFormat);
+        drawFormat.Dispose();
+        drawBrush.Dispose();
+        drawFont.Dispose();
 
         e.Graphics.DrawImage(image, 0, 0);
 
         directionCounter++;
       }
+      pen.Dispose();
+      g.Dispose();
+      image.Dispose();
     }
 
     private void Orientation_MouseDown(object sender, System.Windows.Forms.MouseEventArgs e)

@@ -1033,9 +1033,9 @@ namespace BELLERO.Forms
 				this.textBoxDefaultFilepath.Text = filename;
 				String ext = System.IO.Path.GetExtension(filename);
 
-				// The comparison is case-sensitive. Any other extension, including a differently
-				// cased ".gfx_unit", is treated as a picture file.
-				if (ext != ".Gfx_Unit") { // Graphics file
+				// The comparison ignores case, like the dialog's filter. Any other extension is
+				// treated as a picture file.
+				if (!String.Equals(ext, ".Gfx_Unit", StringComparison.OrdinalIgnoreCase)) { // Graphics file
 					this.comboBoxFrameFilter.Enabled = this.numericUpDownFrom.Enabled = this.numericUpDownTo.Enabled =  this.buttonSavePackage.Enabled = true;
 					this.animation = new UnitAnimationBuilder();
 					((UnitAnimationBuilder)this.animation).SetPictureFile(filename);
@@ -1447,8 +1447,10 @@ namespace BELLERO.Forms
 				int x = 150 - center.X;
 				int y = 150 - center.Y;
 
-				if (frame != null)
+				if (frame != null) {
 					drawSurface.DrawImage(frame, x,y, frame.Width, frame.Height);
+					frame.Dispose();
+				}
 			}
 
 			// Draw unit animation
@@ -1483,8 +1485,10 @@ namespace BELLERO.Forms
 					// Draw frame
 					drawSurface.DrawImage(frame, x,y,(int)((decimal) frame.Width * this.numericUpDownScale.Value /100),(int)((decimal) frame.Height * this.numericUpDownScale.Value /100) );
 					if (this.checkBoxFrame.Checked) {
+						pen.Dispose();
 						pen = new Pen(Color.LightGreen);
 						drawSurface.DrawRectangle(pen, x,y,(int)((decimal) frame.Width * this.numericUpDownScale.Value /100),(int)((decimal) frame.Height * this.numericUpDownScale.Value /100));
+						pen.Dispose();
 						pen = new Pen(Color.Green);
 						// The green box outlines the animation's frame size, positioned from the
 						// distance between Center and TopLeft and scaled like the frame.
@@ -1492,11 +1496,15 @@ namespace BELLERO.Forms
 						y = 150 - (int)((decimal) (animation.Center.Y - animation.TopLeft.Y) *this.numericUpDownScale.Value /100);
 						drawSurface.DrawRectangle(pen, x,y,(int)((decimal) this.animation.FrameSize.Width * this.numericUpDownScale.Value /100),(int)((decimal) this.animation.FrameSize.Height *this.numericUpDownScale.Value /100));
 					}
+					frame.Dispose();
 				} 
 			}
 
 			// Draw the plane
 			e.Graphics.DrawImageUnscaled(buffer, 0, 0);
+			pen.Dispose();
+			drawSurface.Dispose();
+			buffer.Dispose();
 		}
 
 		private void buttonCreatePackage_Click(object sender, System.EventArgs e)

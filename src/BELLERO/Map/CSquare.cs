@@ -283,7 +283,7 @@ namespace BELLERO.Map
         }
 
         /// <summary>
-        /// Delta has no case, so a delta border, like any unknown value, reads "Outside".
+        /// An unknown value reads "Outside".
         /// </summary>
         public string BorderTypeText(eBorderPosition borderPosition)
         {
@@ -295,6 +295,8 @@ namespace BELLERO.Map
                     return "Minor river";
                 case eRiver.MajorRiver:
                     return "Major river";
+                case eRiver.Delta:
+                    return "Delta";
             }
             return "Outside";
         }

@@ -713,6 +713,7 @@ namespace BELLERO.Tile
 				graphics.DrawImage(visibilityCanvasArray[CVisibilityCanvasArray.eIndex.Total].TilesArray[line, column],
 	                          leftTile, topTile);
 			}
+			ia.Dispose();
 		}
 
 	}

@@ -266,10 +266,17 @@ namespace BELLERO.Units
             {
                 BinaryFormatter Bformatter = new BinaryFormatter();
                 // The binder lets only the listed types be rebuilt. Any other type in the file
-                // throws SerializationException out of Load.
+                // throws SerializationException out of Load, once the file is closed.
                 Bformatter.Binder = new UnitAnimationBinder();
-                UnitAnimationInfo UAnim = (UnitAnimationInfo)Bformatter.Deserialize(stream);
-                stream.Close();
+                UnitAnimationInfo UAnim;
+                try
+                {
+                    UAnim = (UnitAnimationInfo)Bformatter.Deserialize(stream);
+                }
+                finally
+                {
+                    stream.Close();
+                }
                 this.UnitColor = UAnim.UnitColor;
                 this.FactionColored = (ColorMode)UAnim.FactionColored;
                 // The count must be set before the arrays are assigned, because its setter
@@ -289,6 +296,7 @@ namespace BELLERO.Units
                 this.Author = UAnim.Author;
                 this.Description = UAnim.Description;
                 this.Credits = UAnim.Credits;
+                return true;
             }
             return false;
         }
@@ -475,6 +483,10 @@ namespace BELLERO.Units
                     }
                 }
                 storyboard.Save(Path, ImageFormat.Bmp);
+                gColor.Dispose();
+                color.Dispose();
+                gStoryboard.Dispose();
+                storyboard.Dispose();
                 MessageBox.Show("Storyboard created\nFrame size is " + FrameSize.ToString(), "Report", MessageBoxButtons.OK, MessageBoxIcon.Information);
             }
         }
@@ -529,16 +541,24 @@ namespace BELLERO.Units
                         // This depends on the loops visiting orientation 0, frame 0 first.
                         if (orientation == 0 && frame == 0)
                         {
+                            compress.Dispose();
                             compress = new Bitmap(tmpFileImage);
-                            compress.Save(Path, CodecInfo, null);
+                            compress.Save(Path, CodecInfo, ListEncoder);
+                            // The later images are added as pages of that file.
+                            ListEncoder.Param[0] = new EncoderParameter(ParamEncoder, (long)EncoderValue.FrameDimensionPage);
                         }
                         else
                         {
-                            compress.SaveAdd(tmpFileImage, null);
+                            compress.SaveAdd(tmpFileImage, ListEncoder);
                         }
                     }
                 }
-                compress.SaveAdd(null);
+                // The last call closes the file.
+                ListEncoder.Param[0] = new EncoderParameter(ParamEncoder, (long)EncoderValue.Flush);
+                compress.SaveAdd(ListEncoder);
+                g.Dispose();
+                tmpFileImage.Dispose();
+                compress.Dispose();
 
                 MessageBox.Show("Storyboard created\nFrame size is " + FrameSize.ToString(), "Report", MessageBoxButtons.OK, MessageBoxIcon.Information);
             }
@@ -591,6 +611,10 @@ namespace BELLERO.Units
         }
         public void SetPictureFile(string FileName)
         { 
+            if (pictureFile != null)
+            {
+                pictureFile.Dispose();
+            }
             pictureFile = new Bitmap(FileName);
             // Resets to zero frames through the base setter, which empties both frame arrays until
             // the frames are rebuilt.

@@ -185,6 +185,7 @@ namespace BELLERO.WorldView
             }
             
             this.pViewport.DrawImage(pBackBuffer, this.pClientArea);
+            graphics.Dispose();
         }
 
         /// <summary>
@@ -211,7 +212,11 @@ namespace BELLERO.WorldView
         /// </summary>
         public void SetGlobalView(ref CWorldMap WorldMap)
         {
-            // Allocation
+            // Allocation, releasing the picture made for the map before
+            if (GlobalView != null)
+            {
+                GlobalView.Dispose();
+            }
             GlobalView = new Bitmap(WorldMap.MapSize.Width, WorldMap.MapSize.Height, System.Drawing.Imaging.PixelFormat.Format32bppPArgb);
             for (Int32 i = 0; i < WorldMap.MapSize.Height; i++)
             {
@@ -348,6 +353,9 @@ namespace BELLERO.WorldView
                 Point DestP = new Point((iTileWidth + iTileHeight) * g_width, g_height * i);
                 g.DrawLine(MyPenLeftRightGrid, FromP, DestP);
             }
+            MyPenLeftRightGrid.Dispose();
+            MyPenOverOnGrid.Dispose();
+            g.Dispose();
         }
 
         #endregion
