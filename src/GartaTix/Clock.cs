@@ -28,21 +28,21 @@ namespace GartaTix
             string timeString="";
             // Each field holds milliseconds, not units; seconds wraps after one minute so it only
             // ever supplies the seconds digits.
-            seconds += gametime.ElapsedGameTime.Milliseconds;
-            if (seconds > 60000)
+            seconds += (int)gametime.ElapsedGameTime.TotalMilliseconds;
+            if (seconds >= 60000)
             {
                 seconds -= 60000;
             }
             // Minutes accumulates the same milliseconds but wraps after an hour, so minutes /
             // 60000 stays below 60.
-            minutes += gametime.ElapsedGameTime.Milliseconds;
-            if (minutes > 3600000)
+            minutes += (int)gametime.ElapsedGameTime.TotalMilliseconds;
+            if (minutes >= 3600000)
             {
                 minutes -= 3600000;
             }
             // Hours never wraps; at 3600000 ms per hour an int lasts about 596 hours before
             // overflowing.
-            hours += gametime.ElapsedGameTime.Milliseconds;
+            hours += (int)gametime.ElapsedGameTime.TotalMilliseconds;
             // Pads single digits with a zero, e.g. 5430000 ms gives "01".
             if (hours / 3600000 < 10)
             {

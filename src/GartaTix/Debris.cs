@@ -34,7 +34,7 @@ namespace GartaTix
         {
             aspectRatio = Main.aspectRatio;
             pos = position;
-            StreamReader read = new StreamReader("Data/Database/Debris.txt");
+            using StreamReader read = new StreamReader("Data/Database/Debris.txt");
             read.ReadLine();
             string[] line = read.ReadLine().Split('\t');
             while (line[0] != filename)

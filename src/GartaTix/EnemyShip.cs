@@ -30,7 +30,7 @@ namespace GartaTix
             aspectRatio = Main.aspectRatio;
 
             // The first line is a header; rows are then scanned until column 0 equals filename.
-            StreamReader shipDataFile = new StreamReader(@"Data/Database/Ships.txt");
+            using StreamReader shipDataFile = new StreamReader(@"Data/Database/Ships.txt");
             shipDataFile.ReadLine();
             string[] shipData = shipDataFile.ReadLine().Split('\t');
             // A name that is not in the file reads past the end, where ReadLine returns null and
@@ -290,9 +290,7 @@ namespace GartaTix
             {
                 thrust.Update(gametime);
             }
-            // Removing while counting forward skips the element after each removed one; it is
-            // picked up on the next frame.
-            for (int i = 0; i < thrusts.Count; i++)
+            for (int i = thrusts.Count - 1; i >= 0; i--)
             {
                 if (thrusts[i].isDone)
                 {

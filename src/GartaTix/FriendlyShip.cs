@@ -32,7 +32,7 @@ namespace GartaTix
         public FriendlyShip(string filename)
         {
             aspectRatio = Main.aspectRatio;
-            StreamReader input = new StreamReader("Data/Database/Ships.txt");
+            using StreamReader input = new StreamReader("Data/Database/Ships.txt");
 
             input.ReadLine();
             string[] values = input.ReadLine().Split('\t');
@@ -331,7 +331,7 @@ namespace GartaTix
                 thrust.Update(gametime);
             }
 
-            for (i = 0; i < thrusts.Count; i++)
+            for (i = thrusts.Count - 1; i >= 0; i--)
             {
                 if (thrusts[i].isDone)
                 {

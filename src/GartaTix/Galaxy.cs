@@ -35,7 +35,7 @@ namespace GartaTix
         {
             // File layout: the grid size on the first line, then size rows of comma-separated
             // integers, then one map handle per remaining line.
-            System.IO.StreamReader sr = new System.IO.StreamReader("Data/Galaxy.txt");
+            using System.IO.StreamReader sr = new System.IO.StreamReader("Data/Galaxy.txt");
 
             size = Int32.Parse(sr.ReadLine());
 

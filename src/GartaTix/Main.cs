@@ -1021,6 +1021,9 @@ namespace GartaTix
             
             //create new map
             if (launchType != 3) { map = new Map(galaxy.mapHandles[galaxy.sectors[galaxy.pos.X, galaxy.pos.Y]]); }
+            // The ships of a kept map have been scaled to their level; only those added below are.
+            int keptShips = launchType == 3 ? map.ships.Count : 0;
+            int keptAllies = launchType == 3 ? map.allyShips.Count : 0;
 
             //create player ships
             if (playerShip == null || playerShip.name != system.selectedShip) { playerShip = new Ship(system.selectedShip); }
@@ -1197,6 +1200,8 @@ namespace GartaTix
             }
             //call supports stat calc
             playerShip.UpdateSupports(abilities);
+            // Launches that refill do so up to the maxima the supports raised.
+            if (launchType != 0) { playerShip.armor = playerShip.maxArmor; playerShip.shields = playerShip.maxShields; }
 
             //load ship stuff
             playerShip.hullTex = missionContent.Load<Texture2D>(@"Ships/Textures/" + playerShip.hullTexPath);
@@ -1265,9 +1270,11 @@ namespace GartaTix
                     weapon.explosionTex = missionContent.Load<Texture2D>(@"Particles/Textures/" + weapon.explosionTexPath);
                     weapon.explosionModel = missionContent.Load<Model>(@"Particles/Models/" + weapon.explosionModelPath);
                     //update attack power on ship level
+                    if (map.ships.IndexOf(enemy) < keptShips) continue;
                     weapon.armorAttack = (int)(weapon.armorAttack * (1 + (enemy.percentChange * enemy.level)));
                     weapon.shieldAttack = (int)(weapon.shieldAttack * (1 + (enemy.percentChange * enemy.level)));
                 }
+                if (map.ships.IndexOf(enemy) < keptShips) continue;
                 //assign health and shields
                 enemy.maxArmor = (int)(enemy.maxArmor * (1 + (enemy.percentChange * enemy.level)));
                 // Boss doubling is applied after the level scaling, so a boss gets twice the
@@ -1302,9 +1309,11 @@ namespace GartaTix
                     weapon.explosionTex = missionContent.Load<Texture2D>(@"Particles/Textures/" + weapon.explosionTexPath);
                     weapon.explosionModel = missionContent.Load<Model>(@"Particles/Models/" + weapon.explosionModelPath);
                     //update attack power on ship level
+                    if (map.allyShips.IndexOf(friendly) < keptAllies) continue;
                     weapon.armorAttack = (int)(weapon.armorAttack * (1 + (friendly.percentChange * friendly.level)));
                     weapon.shieldAttack = (int)(weapon.shieldAttack * (1 + (friendly.percentChange * friendly.level)));
                 }
+                if (map.allyShips.IndexOf(friendly) < keptAllies) continue;
                 //assign health and shields
                 friendly.maxArmor = (int)(friendly.maxArmor * (1 + (friendly.percentChange * friendly.level)));
                 if (friendly.isBoss == true) { friendly.maxArmor *= 2; }
@@ -1469,7 +1478,7 @@ namespace GartaTix
             missions = new List<Mission>();
 
             //create reader for database
-            StreamReader reader = new StreamReader(@"Data/Database/Missions.txt");
+            using StreamReader reader = new StreamReader(@"Data/Database/Missions.txt");
             // Skips the header, blank rows and rows starting with #.
             reader.ReadLine();
             while (!reader.EndOfStream)

@@ -64,7 +64,7 @@ namespace GartaTix {
         /// columns inside a cell are split on '#'.
         /// </summary>
         public Mission(string filename) {
-            StreamReader reader = new StreamReader("Data/Database/Missions.txt");
+            using StreamReader reader = new StreamReader("Data/Database/Missions.txt");
             // The first line of the file is a header row and is skipped.
             reader.ReadLine();
             string[] line = reader.ReadLine().Split('\t');
@@ -352,17 +352,15 @@ namespace GartaTix {
 
             string str = "";
 
-            seconds += gametime.ElapsedGameTime.Milliseconds;
-            // Wraps with a strict greater-than check, so exactly 60000 ms is kept for one frame
-            // and shows as second 60.
-            if (seconds > 60000) {
+            seconds += (int)gametime.ElapsedGameTime.TotalMilliseconds;
+            if (seconds >= 60000) {
                 seconds -= 60000;
             }
-            minutes += gametime.ElapsedGameTime.Milliseconds;
-            if (minutes > 3600000) {
+            minutes += (int)gametime.ElapsedGameTime.TotalMilliseconds;
+            if (minutes >= 3600000) {
                 minutes -= 3600000;
             }
-            hours += gametime.ElapsedGameTime.Milliseconds;
+            hours += (int)gametime.ElapsedGameTime.TotalMilliseconds;
 
             // Pads single digits with a leading zero; for example, 65000 ms in seconds gives "05".
             if (minutes / 60000 < 10)

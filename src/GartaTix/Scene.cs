@@ -50,13 +50,16 @@ namespace GartaTix
                     StreamReader file = File.OpenText("Data/Scenes/" + filename + ".txt");
 
                     // Each page takes three lines: the portrait key, the voice entry, then the
-                    // text with '#' between its lines. A final group with fewer than three lines
-                    // leaves nulls in the lists.
+                    // text with '#' between its lines. A final group with fewer than three lines,
+                    // such as a trailing blank line, is no page.
                     while(!file.EndOfStream)
                     {
-                        headers.Add(file.ReadLine());
-                        voices.Add(file.ReadLine());
-                        messages.Add(file.ReadLine().Split('#'));
+                        string header = file.ReadLine(), voice = file.ReadLine(), text = file.ReadLine();
+                        if (text == null)
+                            break;
+                        headers.Add(header);
+                        voices.Add(voice);
+                        messages.Add(text.Split('#'));
                         // One reveal counter per text line, starting at 0. It runs parallel to
                         // messages[phase].
                         messagePlaces.Add(new int[messages[messages.Count - 1].Length]);

@@ -95,7 +95,7 @@ namespace GartaTix
             // Columns are tab-separated and looked up by fixed index, 0 to 22, so the column order
             // in the file must not change. If no row's name matches filename, ReadLine returns
             // null at the end of the file and Split throws.
-            StreamReader sr = new StreamReader("Data/Database/Ships.txt");
+            using StreamReader sr = new StreamReader("Data/Database/Ships.txt");
             sr.ReadLine();
             string[] temp = sr.ReadLine().Split('\t');
             while(temp[0] != filename)
@@ -158,7 +158,7 @@ namespace GartaTix
         /// </summary>
         public void RestoreStats(string filename)
         {
-            StreamReader sr = new StreamReader("Data/Database/Ships.txt");
+            using StreamReader sr = new StreamReader("Data/Database/Ships.txt");
             sr.ReadLine();
             string[] temp = sr.ReadLine().Split('\t');
             while (temp[0] != filename)
@@ -177,6 +177,8 @@ namespace GartaTix
                 weapons[i].maxAmmo = wep.maxAmmo;
                 weapons[i].armorAttack = wep.armorAttack;
                 weapons[i].shieldAttack = wep.shieldAttack;
+                weapons[i].reloadRate = wep.reloadRate;
+                weapons[i].range = wep.range;
 
                 i++;
             }
@@ -202,7 +204,7 @@ namespace GartaTix
         /// </summary>
         public void RestoreStatsToFull(string filename)
         {
-            StreamReader sr = new StreamReader("Data/Database/Ships.txt");
+            using StreamReader sr = new StreamReader("Data/Database/Ships.txt");
             sr.ReadLine();
             string[] temp = sr.ReadLine().Split('\t');
             while (temp[0] != filename)
@@ -222,6 +224,8 @@ namespace GartaTix
                 weapons[i].ammo = weapons[i].maxAmmo;
                 weapons[i].armorAttack = wep.armorAttack;
                 weapons[i].shieldAttack = wep.shieldAttack;
+                weapons[i].reloadRate = wep.reloadRate;
+                weapons[i].range = wep.range;
 
                 i++;
             }
@@ -370,7 +374,7 @@ namespace GartaTix
             foreach (Particle p in thrusts)
                 p.Update(gametime);
 
-            for (int i = 0; i < thrusts.Count; i++ )
+            for (int i = thrusts.Count - 1; i >= 0; i-- )
             {
                 if (thrusts[i].isDone)
                     thrusts.Remove(thrusts[i]);
@@ -435,7 +439,9 @@ namespace GartaTix
                 foreach (Weapon w in weapons)
                     foreach (Particle p in w.bullets)
                     {
-                        if (p.collision.Intersects(e.collision))
+                        // An enemy already destroyed this frame takes no more hits, so its kill
+                        // is paid once.
+                        if (p.collision.Intersects(e.collision) && e.armor > 0)
                         {
                             // Damage goes to shields first. Shots that reach 0 or below then also
                             // hit armor in the same shot, because the second check sees the new
@@ -457,9 +463,6 @@ namespace GartaTix
 
                             p.isDone = true;
                             w.Explode(camera, device, this, p);
-                            // This branch runs for every bullet that hits while armor is at or
-                            // below 0, so the rewards below are paid once per such hit in this
-                            // frame.
                             if (e.armor <= 0)
                             {
                                 // Rewards add the support bonus fraction cpUp or xpUp, truncated.
@@ -634,7 +637,7 @@ namespace GartaTix
             {
                 foreach (Weapon w in weapons)
                     foreach (Particle p in w.bullets)
-                        if (p.collision.Intersects(d.collision))
+                        if (p.collision.Intersects(d.collision) && d.armor > 0)
                         {
                             d.armor -= w.armorAttack;
                             sound.PlaySfx("ArmorHit");
@@ -1016,7 +1019,7 @@ namespace GartaTix
         {
             if (targetBehavior == TargetingBehavior.Nearest)
             {
-                for (int i = 0; i < otherShips.Count; i++)
+                for (int i = otherShips.Count - 1; i >= 0; i--)
                 {
                     if (Math.Abs(otherShips[i].pos.X - pos.X) > radarRange && Math.Abs(otherShips[i].pos.Y - pos.Y) > radarRange && Math.Abs(otherShips[i].pos.Z - pos.Z) > radarRange)
                     {
@@ -1028,17 +1031,17 @@ namespace GartaTix
                 foreach (EnemyShip e in otherShips)
                 {
                     Vector3 temp = e.pos - pos;
-                    // Nearest uses the signed mean of the axis offsets, not a distance.
-                    if ((temp.X + temp.Y + temp.Z) / 3 < closest)
+                    // Nearest uses the mean of the axis gaps, whichever side they lie on.
+                    if ((Math.Abs(temp.X) + Math.Abs(temp.Y) + Math.Abs(temp.Z)) / 3 < closest)
                     {
-                        closest = (temp.X + temp.Y + temp.Z) / 3;
+                        closest = (Math.Abs(temp.X) + Math.Abs(temp.Y) + Math.Abs(temp.Z)) / 3;
                         currentTarget = e;
                     }
                 }
             }
             else if (targetBehavior == TargetingBehavior.Strongest)
             {
-                for (int i = 0; i < otherShips.Count; i++)
+                for (int i = otherShips.Count - 1; i >= 0; i--)
                 {
                     if (Math.Abs(otherShips[i].pos.X - pos.X) > radarRange && Math.Abs(otherShips[i].pos.Y - pos.Y) > radarRange && Math.Abs(otherShips[i].pos.Z - pos.Z) > radarRange)
                     {
@@ -1060,7 +1063,7 @@ namespace GartaTix
             }
             else if (targetBehavior == TargetingBehavior.Weakest)
             {
-                for (int i = 0; i < otherShips.Count; i++)
+                for (int i = otherShips.Count - 1; i >= 0; i--)
                 {
                     if (Math.Abs(otherShips[i].pos.X - pos.X) > radarRange && Math.Abs(otherShips[i].pos.Y - pos.Y) > radarRange && Math.Abs(otherShips[i].pos.Z - pos.Z) > radarRange)
                     {
@@ -1090,7 +1093,7 @@ namespace GartaTix
         {
             if (targetBehavior == TargetingBehavior.Nearest)
             {
-                for (int i = 0; i < otherShips.Count; i++)
+                for (int i = otherShips.Count - 1; i >= 0; i--)
                 {
                     if (Math.Abs(otherShips[i].pos.X - pos.X) > radarRange && Math.Abs(otherShips[i].pos.Y - pos.Y) > radarRange && Math.Abs(otherShips[i].pos.Z - pos.Z) > radarRange)
                     {
@@ -1102,21 +1105,21 @@ namespace GartaTix
                 foreach (FriendlyShip f in otherShips)
                 {
                     Vector3 temp = f.pos - pos;
-                    if ((temp.X + temp.Y + temp.Z) / 3 < closest)
+                    if ((Math.Abs(temp.X) + Math.Abs(temp.Y) + Math.Abs(temp.Z)) / 3 < closest)
                     {
-                        closest = (temp.X + temp.Y + temp.Z) / 3;
+                        closest = (Math.Abs(temp.X) + Math.Abs(temp.Y) + Math.Abs(temp.Z)) / 3;
                         currentTarget = f;
                     }
                 }
                 Vector3 temp2 = player.pos - pos;
-                if ((temp2.X + temp2.Y + temp2.Z) / 3 < closest)
+                if ((Math.Abs(temp2.X) + Math.Abs(temp2.Y) + Math.Abs(temp2.Z)) / 3 < closest)
                 {
                     currentTarget = player;
                 }
             }
             else if (targetBehavior == TargetingBehavior.Strongest)
             {
-                for (int i = 0; i < otherShips.Count; i++)
+                for (int i = otherShips.Count - 1; i >= 0; i--)
                 {
                     if (Math.Abs(otherShips[i].pos.X - pos.X) > radarRange && Math.Abs(otherShips[i].pos.Y - pos.Y) > radarRange && Math.Abs(otherShips[i].pos.Z - pos.Z) > radarRange)
                     {
@@ -1141,7 +1144,7 @@ namespace GartaTix
             }
             else if (targetBehavior == TargetingBehavior.Weakest)
             {
-                for (int i = 0; i < otherShips.Count; i++)
+                for (int i = otherShips.Count - 1; i >= 0; i--)
                 {
                     if (Math.Abs(otherShips[i].pos.X - pos.X) > radarRange && Math.Abs(otherShips[i].pos.Y - pos.Y) > radarRange && Math.Abs(otherShips[i].pos.Z - pos.Z) > radarRange)
                     {
@@ -1219,19 +1222,21 @@ namespace GartaTix
         }
 
         /// <summary>
-        /// Adds each equipped ability's fractions onto the current values, so running it twice
-        /// compounds. Call RestoreStats first. Armor and shields are scaled but their maximums are
-        /// not. xpUp and cpUp are overwritten, so only the last equipped ability counts.
+        /// Adds each equipped ability's fractions onto the ship's stats, so running it twice
+        /// compounds. Call RestoreStats first. Defence raises the maximum armor and shields. xpUp
+        /// and cpUp are the sums of the equipped abilities' bonuses.
         /// </summary>
         public void UpdateSupports(List<SupportAbility> abilities)
         {
+            xpUp = 0;
+            cpUp = 0;
             foreach (SupportAbility s in abilities)
             {
                 if (s.isEquipped)
                 {
                     maxSpeed += maxSpeed * s.thrustUp;
-                    armor += (int)(armor * s.defUp);
-                    shields += (int)(shields * s.defUp);
+                    maxArmor += (int)(maxArmor * s.defUp);
+                    maxShields += (int)(maxShields * s.defUp);
                     radarRange += (int)(radarRange * s.radarUp);
                     foreach (Weapon w in weapons)
                     {
@@ -1241,8 +1246,8 @@ namespace GartaTix
                         w.reloadRate += (int)(w.reloadRate * s.reloadUp);
                         w.range += (int)(w.range * s.rangeUp);
                     }
-                    xpUp = s.xpUp;
-                    cpUp = s.creditUp;
+                    xpUp += s.xpUp;
+                    cpUp += s.creditUp;
                 }
             }
         }

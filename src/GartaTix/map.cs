@@ -144,9 +144,8 @@ namespace GartaTix
                 {
                     string type = reader.ReadLine();
                     int num = int.Parse(reader.ReadLine());
-                    // The bound is inclusive, so num + 1 pieces are created; each is scattered at
-                    // random on the floor plane.
-                    for (int i = 0; i <= num; i++)
+                    // Each of the num pieces is scattered at random on the floor plane.
+                    for (int i = 0; i < num; i++)
                     {
                         debris.Add(new Debris(type, rand, new Vector3(rand.Next((int)size.X), 0, rand.Next((int)size.Z))));
                     }

@@ -45,15 +45,14 @@ namespace Intelligence
             text_3 = new List<String>();
 
             // The file is read in groups of four lines: texture path, then three caption lines. A
-            // short last group leaves null captions, and only the third is replaced with an empty
-            // string.
+            // short last group gets empty captions.
             System.IO.StreamReader sr = new System.IO.StreamReader("Data/StoryBoards/" + filename + ".txt");
 
             while(!sr.EndOfStream)
             {
                 texturePaths.Add(sr.ReadLine());
-                text_1.Add(sr.ReadLine());
-                text_2.Add(sr.ReadLine());
+                text_1.Add(sr.ReadLine() ?? "");
+                text_2.Add(sr.ReadLine() ?? "");
                 text_3.Add(sr.ReadLine());
                 if (text_3[text_3.Count - 1] == null)
                 {

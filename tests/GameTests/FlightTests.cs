@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using System.Linq;
 using GartaTix;
 using Microsoft.Xna.Framework;
@@ -52,6 +53,48 @@ public class FlightTests
         Assert.Equal(credits + raider.reward, game.system.credits);
         Assert.Equal(raider.xp, game.player.xp);
         Assert.Equal(1, game.achievementHandler.GetAchievement("Rookie Pilot", game.achievements).variable);
+    }
+
+    [Fact]
+    public void AVolleyThatDestroysAShipPaysItsKillOnce()
+    {
+        Main game = Play.Start();
+        game.map.ships.Clear();
+        game.map.debris.Clear();
+        EnemyShip raider = new EnemyShip("Raider");
+        raider.pos = game.playerShip.pos + new Vector3(0, 0, 103);
+        raider.accel = 0;
+        raider.shields = 0;
+        raider.armor = 1;
+        game.map.ships.Add(raider);
+        int credits = game.system.credits;
+
+        // The Twin Laser's two shots hit side by side in the same frame.
+        game.playerShip.selectedWeapon = 2;
+        for (int i = 0; i < 40 && game.map.ships.Contains(raider); i++)
+            Play.Frames(1, Keys.Space);
+        Assert.DoesNotContain(raider, game.map.ships);
+        Assert.Equal(credits + raider.reward, game.system.credits);
+        Assert.Equal(raider.xp, game.player.xp);
+        Assert.Equal(1, game.achievementHandler.GetAchievement("Rookie Pilot", game.achievements).variable);
+    }
+
+    [Fact]
+    public void NearestTargetingTakesTheNearestShipOnEitherSide()
+    {
+        _ = Play.Game;
+        FriendlyShip wingman = new FriendlyShip("Archon F-100");
+        EnemyShip near = new EnemyShip("Raider"), far = new EnemyShip("Raider");
+        near.pos = new Vector3(100, 0, 0);
+        far.pos = new Vector3(-500, 0, 0);
+        wingman.ChooseTarget(new List<EnemyShip> { near, far });
+        Assert.Same(near, wingman.currentTarget);
+
+        Ship player = new Ship("Archon F-100");
+        player.pos = new Vector3(400, 0, 0);
+        wingman.pos = new Vector3(-800, 0, 0);
+        near.ChooseTarget(player, new List<FriendlyShip> { wingman });
+        Assert.Same(player, near.currentTarget);
     }
 
     [Fact]

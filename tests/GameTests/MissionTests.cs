@@ -116,6 +116,25 @@ public class MissionTests
     }
 
     [Fact]
+    public void ASceneFileEndingInABlankLineShowsItsWholePages()
+    {
+        Main game = Play.Start();
+        File.WriteAllText("Data/Scenes/Blank_Test.txt", File.ReadAllText("Data/Scenes/Start.txt") + "\n");
+        try
+        {
+            game.scene = new Scene("Blank_Test");
+        }
+        finally
+        {
+            File.Delete("Data/Scenes/Blank_Test.txt");
+        }
+        Assert.Equal(new[] { "Captain Ralius", "Vance" }, game.scene.headers);
+        for (int i = 0; i < 10 && game.scene.handle != null; i++)
+            Play.Frames(20, Keys.Space);
+        Assert.Null(game.scene.handle);
+    }
+
+    [Fact]
     public void TheMissionClockCountsMillisecondsAndShowsMinutesAndSeconds()
     {
         _ = Play.Game;

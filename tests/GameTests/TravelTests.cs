@@ -71,4 +71,45 @@ public class TravelTests
         Play.Frames(5);
         Assert.Equal(Main.CurrentState.Menu, Main.currentState);
     }
+
+    [Fact]
+    public void LeavingTheStationKeepsTheSectorsShipsAsTheyWere()
+    {
+        Main game = Play.Start(null, 18, 2);
+        EnemyShip raider = new EnemyShip("Raider");
+        raider.pos = new Vector3(100, 0, 100);
+        raider.level = 2;
+        game.map.ships.Add(raider);
+        int armor = raider.maxArmor, attack = raider.weapons[0].armorAttack, reward = raider.reward;
+
+        game.playerShip.pos = game.map.spaceStation.pos - new Vector3(90, 0, 0);
+        Play.Frames(1, Keys.A);
+        foreach (Keys key in new[] { Keys.Down, Keys.Down, Keys.Down, Keys.Enter })
+        {
+            Play.Frames(30);
+            Play.Frames(1, key);
+        }
+        Assert.Equal(Main.CurrentState.Explore, Main.currentState);
+        Assert.Contains(raider, game.map.ships);
+        Assert.Equal(armor, raider.maxArmor);
+        Assert.Equal(attack, raider.weapons[0].armorAttack);
+        Assert.Equal(reward, raider.reward);
+    }
+
+    [Fact]
+    public void EachLaunchAppliesTheEquippedTalentsOnce()
+    {
+        Main game = Play.Start(null, 18, 2);
+        // No shipped talent raises reload or range: this one is given both.
+        SupportAbility talent = game.abilities[0];
+        talent.isEquipped = true;
+        talent.reloadUp = talent.rangeUp = 0.5f;
+        game.Launch(Vector3.Zero, 0);
+        Weapon laser = game.playerShip.weapons[0];
+        int reload = laser.reloadRate, range = laser.range;
+
+        game.Launch(Vector3.Zero, 0);
+        Assert.Equal(reload, laser.reloadRate);
+        Assert.Equal(range, laser.range);
+    }
 }
