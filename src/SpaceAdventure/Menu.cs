@@ -186,7 +186,7 @@ namespace SpaceAdventure
                     if (currentState == CurrentState.Mail && pos[layer].Y > mails.Count - 1)
                         pos[layer].Y = mails.Count - 1;
                     if (currentState == CurrentState.MissionSelect && pos[layer].Y > missions.Count - 1)
-                        pos[layer].Y = missions.Count - 1;
+                        pos[layer].Y = Math.Max(missions.Count - 1, 0);
                     if (currentState == CurrentState.ShipSelect && pos[0].Y > ships.Count - 1)
                         pos[0].Y = ships.Count - 1;
                     if (currentState == CurrentState.BuyShip && pos[0].Y > storeShips.Count - 1)
@@ -205,10 +205,10 @@ namespace SpaceAdventure
                         Main.screenSize.Height++;
                     if (currentState == CurrentState.System && pos[layer].Y > system.saveFiles.Count - 1)
                         pos[layer].Y = system.saveFiles.Count - 1;
-                    // The RGB sub-rows (option 4) only have rows 0–2. Option 2 (Controls) never
-                    // opens layer 1 from Enter, so in practice this clamp only matters for colour.
-                    if (currentState == CurrentState.Config && layer == 1 && pos[0].Y == 2 && pos[layer].Y > 2)
-                        pos[layer].Y = 2;
+                    // The RGB sub-rows (option 4) only have rows 0–2. The other options have no
+                    // rows, so Down keeps pos[1] at 0 there.
+                    if (currentState == CurrentState.Config && layer == 1 && pos[0].Y < 4)
+                        pos[layer].Y = 0;
                     if (currentState == CurrentState.Config && layer == 1 && pos[0].Y == 4 && pos[layer].Y > 2)
                         pos[layer].Y = 2;
 
@@ -573,7 +573,7 @@ namespace SpaceAdventure
                     #region Mission Launchpad
                     if (currentState == CurrentState.MissionSelect)
                     {
-                        if (layer == 0 && timer == 0)
+                        if (layer == 0 && timer == 0 && missions.Count > 0)
                         {
                             sound.SoftenMusic();
                             sound.PlayBriefing(missions[(int)pos[0].Y].briefingAudio);
@@ -771,8 +771,9 @@ namespace SpaceAdventure
                     #endregion
                     // This makes sure every confirm press in a submenu reloads timer, even when no
                     // branch above acted, for example a purchase refused for lack of credits. Hub
-                    // and MissionSelect are left out.
-                    if (currentState != CurrentState.Hub && currentState != CurrentState.MissionSelect && timer == 0)
+                    // and the mission briefing are left out: Main confirms the briefing on this
+                    // press and reloads timer itself.
+                    if (currentState != CurrentState.Hub && (currentState != CurrentState.MissionSelect || layer == 0) && timer == 0)
                         timer = clickDelay;
                     sound.PlaySfx("Decision");
                 }
@@ -798,9 +799,9 @@ namespace SpaceAdventure
             foreach (Particle i in stars)
                 i.Update(gametime);
             // Finished stars are pruned after all stars have been updated.
-            for (int i = 0; i < stars.Count; i++)
+            for (int i = stars.Count - 1; i >= 0; i--)
                 if(stars[i].isDone)
-                    stars.Remove(stars[i]);
+                    stars.RemoveAt(i);
 
             #endregion
 

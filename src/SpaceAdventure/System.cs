@@ -237,6 +237,7 @@ namespace SpaceAdventure
             catch
             {
                 container.Dispose();
+                throw;
             }
         }
 
@@ -406,6 +407,7 @@ namespace SpaceAdventure
             catch
             {
                 container.Dispose();
+                throw;
             }
         }
 

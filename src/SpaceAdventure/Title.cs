@@ -154,6 +154,7 @@ namespace SpaceAdventure
                             }
                             catch
                             {
+                                currentState = CurrentState.Hub;
                                 timer = clickDelay;
                                 pos.Y = 0;
                             }

@@ -86,6 +86,7 @@ namespace StarCrossII
                 {
                     container.Dispose();
                 }
+                throw;
             }
         }
         /// <summary>
@@ -121,12 +122,15 @@ namespace StarCrossII
                 StreamReader reader;
                 foreach (Achievement achieve in achievements)
                 {
-                    // A file that doesn't exist yet is created empty, so bool.Parse gets null and
-                    // throws; the catch then stops loading the rest.
+                    // A file that doesn't exist yet is created empty; its achievement keeps its
+                    // starting values and the rest still load.
                     file = container.OpenFile(Dirname + achieve.handle + ".tea", FileMode.OpenOrCreate);
                     reader = new StreamReader(file);
-                    achieve.isUnlocked = bool.Parse(reader.ReadLine());
-                    achieve.variable = int.Parse(reader.ReadLine(), CultureInfo.InvariantCulture);
+                    if (file.Length > 0)
+                    {
+                        achieve.isUnlocked = bool.Parse(reader.ReadLine());
+                        achieve.variable = int.Parse(reader.ReadLine(), CultureInfo.InvariantCulture);
+                    }
                     reader.Close();
                 }
                 container.Dispose();

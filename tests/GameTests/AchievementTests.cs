@@ -29,4 +29,17 @@ public class AchievementTests
         Assert.True(game.achievementHandler.GetAchievement("Merchant", game.achievements).isUnlocked);
         Assert.False(game.achievementHandler.GetAchievement("Loan Shark", game.achievements).isUnlocked);
     }
+
+    [Fact]
+    public void AnAchievementWithoutASavedFileLeavesTheOthersToLoad()
+    {
+        Main game = Play.Game;
+        game.achievementHandler.GetAchievement("Merchant", game.achievements).isUnlocked = true;
+        StorageContainer container = null;
+        game.achievementHandler.Save(game.deviceManager, ref container, game.achievements);
+        File.Delete(Path.Combine(Play.Saves, "SentientStarSaga/Data/SavedGames/Achievements/Frayed Wires.tea"));
+        game.LoadAchievements();
+        game.achievementHandler.Load(game.deviceManager, ref container, game.achievements);
+        Assert.True(game.achievementHandler.GetAchievement("Merchant", game.achievements).isUnlocked);
+    }
 }

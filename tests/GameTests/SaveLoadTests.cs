@@ -91,6 +91,43 @@ public class SaveLoadTests : GameDriver
         Assert.Equal(0, game.title.pos.Y);
         Assert.Equal("Archon F-100", game.ships[0].name);
         Look();
+
+        // A partly written save: its reading stops halfway.
+        lines[7] = "Archon F-100";
+        File.WriteAllLines(file, lines[..(lines.Length / 2)]);
+        Press(Keys.Down, Keys.Enter);
+        Assert.Equal(Main.CurrentState.Title, Main.currentState);
+    }
+
+    [Fact]
+    public void AFailedSaveSendsTheCursorBackToTheFirstSlot()
+    {
+        // Storage that can't write a medal's file, then one that can't write the slot's file.
+        string medal = Path.Combine(Play.Saves, Main.storagePath, "Data/SavedGames/Achievements/Merchant.tea");
+        Directory.CreateDirectory(medal);
+        DockAtSolStation();
+        Open(8);
+        Press(Keys.Down, Keys.Down, Keys.Down, Keys.Enter);
+        Assert.Equal(0, game.menu.pos[0].Y);
+
+        Directory.Delete(medal);
+        string slot = Path.Combine(Play.Saves, Main.storagePath, "SavedGames/system_3.tea");
+        File.Delete(slot);
+        Directory.CreateDirectory(slot);
+        Press(Keys.Down, Keys.Down, Keys.Down, Keys.Enter);
+        Assert.Equal(0, game.menu.pos[0].Y);
+    }
+
+    [Fact]
+    public void LoadStaysOnTheTitleWhenTheStorageCannotBeRead()
+    {
+        // A file where the storage folder should be: no container opens.
+        Directory.CreateDirectory(Path.GetDirectoryName(Play.Saves));
+        File.WriteAllText(Play.Saves, "");
+        Press(Keys.Space, Keys.Down, Keys.Enter);
+        Look();
+        File.Delete(Play.Saves);
+        Assert.Equal(Title.CurrentState.Hub, game.title.currentState);
     }
 
     [Fact]

@@ -193,6 +193,20 @@ public class StationMenuTests : GameDriver
     }
 
     [Fact]
+    public void AStationSectorWithoutMissionsListsNoneAndEnterDoesNothing()
+    {
+        // As at a station of sector 2, where no mission is offered.
+        DockAtSolStation();
+        game.menu.sector = 2;
+        Open(1);
+        Press(Keys.Down, Keys.Enter);
+        Look();
+        Assert.Equal(0, game.menu.pos[0].Y);
+        Assert.Equal(0, game.menu.layer);
+        Assert.Null(game.menu.missionChoice);
+    }
+
+    [Fact]
     public void HangarShowsAShipAndEquipsItForTheNextLaunch()
     {
         DockAtSolStation();
@@ -300,6 +314,19 @@ public class StationMenuTests : GameDriver
         Press(Keys.Escape, Keys.Down, Keys.Enter, Keys.Right, Keys.Down, Keys.Right);
         Look();
         Assert.Equal(new Color(240, 5, 255), game.menu.menuColor);
+    }
+
+    [Fact]
+    public void ScreenPositionKeysLeaveTheColourEditorOnItsRows()
+    {
+        DockAtSolStation();
+        Open(7);
+        Press(Keys.Enter);
+        for (int i = 0; i < 12; i++)
+            Press(Keys.Down);
+        Press(Keys.Escape, Keys.Down, Keys.Down, Keys.Down, Keys.Down, Keys.Enter, Keys.Left);
+        Look();
+        Assert.Equal(new Color(230, 0, 255), game.menu.menuColor);
     }
 
     [Fact]
