@@ -49,10 +49,7 @@ public class FlightTests
         Assert.True(raider.shields <= 0);
         for (int i = 0; i < 400 && game.map.ships.Contains(raider); i++)
             Play.Frames(1, Keys.Space);
-        Assert.DoesNotContain(raider, game.map.ships);
-        Assert.Equal(credits + raider.reward, game.system.credits);
-        Assert.Equal(raider.xp, game.player.xp);
-        Assert.Equal(1, game.achievementHandler.GetAchievement("Rookie Pilot", game.achievements).variable);
+        PaidOnce(game, raider, credits);
     }
 
     [Fact]
@@ -73,6 +70,12 @@ public class FlightTests
         game.playerShip.selectedWeapon = 2;
         for (int i = 0; i < 40 && game.map.ships.Contains(raider); i++)
             Play.Frames(1, Keys.Space);
+        PaidOnce(game, raider, credits);
+    }
+
+    /// <summary>The raider is gone and its kill was paid once: credits, XP and the kill count.</summary>
+    static void PaidOnce(Main game, EnemyShip raider, int credits)
+    {
         Assert.DoesNotContain(raider, game.map.ships);
         Assert.Equal(credits + raider.reward, game.system.credits);
         Assert.Equal(raider.xp, game.player.xp);
