@@ -1257,6 +1257,7 @@ namespace GartaTix
             //load enemy ship stuff
             foreach (EnemyShip enemy in map.ships)
             {
+                bool kept = map.ships.IndexOf(enemy) < keptShips;
                 enemy.hullTex = missionContent.Load<Texture2D>(@"Ships/Textures/" + enemy.hullTexPath);
                 enemy.hullModel = missionContent.Load<Model>(@"Ships/Models/" + enemy.hullModelPath);
                 enemy.shieldTex = missionContent.Load<Texture2D>(@"Shields/Textures/" + enemy.shieldTexPath);
@@ -1270,11 +1271,11 @@ namespace GartaTix
                     weapon.explosionTex = missionContent.Load<Texture2D>(@"Particles/Textures/" + weapon.explosionTexPath);
                     weapon.explosionModel = missionContent.Load<Model>(@"Particles/Models/" + weapon.explosionModelPath);
                     //update attack power on ship level
-                    if (map.ships.IndexOf(enemy) < keptShips) continue;
+                    if (kept) continue;
                     weapon.armorAttack = (int)(weapon.armorAttack * (1 + (enemy.percentChange * enemy.level)));
                     weapon.shieldAttack = (int)(weapon.shieldAttack * (1 + (enemy.percentChange * enemy.level)));
                 }
-                if (map.ships.IndexOf(enemy) < keptShips) continue;
+                if (kept) continue;
                 //assign health and shields
                 enemy.maxArmor = (int)(enemy.maxArmor * (1 + (enemy.percentChange * enemy.level)));
                 // Boss doubling is applied after the level scaling, so a boss gets twice the
@@ -1296,6 +1297,7 @@ namespace GartaTix
             //load friendly ship stuff
             foreach (FriendlyShip friendly in map.allyShips)
             {
+                bool kept = map.allyShips.IndexOf(friendly) < keptAllies;
                 friendly.hullTex = missionContent.Load<Texture2D>(@"Ships/Textures/" + friendly.hullTexPath);
                 friendly.hullModel = missionContent.Load<Model>(@"Ships/Models/" + friendly.hullModelPath);
                 friendly.shieldTex = missionContent.Load<Texture2D>(@"Shields/Textures/" + friendly.shieldTexPath);
@@ -1309,11 +1311,11 @@ namespace GartaTix
                     weapon.explosionTex = missionContent.Load<Texture2D>(@"Particles/Textures/" + weapon.explosionTexPath);
                     weapon.explosionModel = missionContent.Load<Model>(@"Particles/Models/" + weapon.explosionModelPath);
                     //update attack power on ship level
-                    if (map.allyShips.IndexOf(friendly) < keptAllies) continue;
+                    if (kept) continue;
                     weapon.armorAttack = (int)(weapon.armorAttack * (1 + (friendly.percentChange * friendly.level)));
                     weapon.shieldAttack = (int)(weapon.shieldAttack * (1 + (friendly.percentChange * friendly.level)));
                 }
-                if (map.allyShips.IndexOf(friendly) < keptAllies) continue;
+                if (kept) continue;
                 //assign health and shields
                 friendly.maxArmor = (int)(friendly.maxArmor * (1 + (friendly.percentChange * friendly.level)));
                 if (friendly.isBoss == true) { friendly.maxArmor *= 2; }
