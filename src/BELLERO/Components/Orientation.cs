@@ -3,7 +3,6 @@ namespace BELLERO.Components
 	using System.Drawing;
 	using System.Windows.Forms;
 	using System.ComponentModel;
-  using BELLERO.Units;
 
 	/// <summary>
 	/// Summary description for Orientation.

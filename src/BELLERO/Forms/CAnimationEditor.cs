@@ -3,7 +3,6 @@ using System.Drawing;
 using System.IO;
 using System.Windows.Forms;
 using BELLERO.Units;
-using Library = BELLERO;
 
 namespace BELLERO.Forms
 {
@@ -1000,7 +999,7 @@ namespace BELLERO.Forms
 			if (openFileDialog1.ShowDialog() == DialogResult.OK)
 			{
 				Directory.SetCurrentDirectory(Application.StartupPath);
-				String filename = Library.CPathLibary.GetRelativePath(openFileDialog1.FileName, Application.StartupPath);
+				String filename = CPathLibary.GetRelativePath(openFileDialog1.FileName, Application.StartupPath);
 
 				this.textBoxReferenceAnimation.Text = filename;
 				this.animationReference.Load(filename);
@@ -1028,7 +1027,7 @@ namespace BELLERO.Forms
 				// The working directory is reset to the startup path before the path is made
 				// relative. The stored path and later loads resolve against it.
 				Directory.SetCurrentDirectory(Application.StartupPath);
-				String filename = Library.CPathLibary.GetRelativePath(openFileDialog1.FileName, Application.StartupPath);
+				String filename = CPathLibary.GetRelativePath(openFileDialog1.FileName, Application.StartupPath);
 
 				this.textBoxDefaultFilepath.Text = filename;
 				String ext = System.IO.Path.GetExtension(filename);

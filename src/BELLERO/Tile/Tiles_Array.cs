@@ -3,7 +3,6 @@ using System;
 using System.Drawing;
 using System.Drawing.Imaging;
 
-using BELLERO.GameData;
 using BELLERO.Map;
 
 namespace BELLERO.Tile
