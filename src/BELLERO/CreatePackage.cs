@@ -319,9 +319,9 @@ namespace BELLERO
 				//create CRC
 				Crc32 crc = new Crc32();
 
-				string localdir = openB.FileName;
+				string sourceFile = openB.FileName;
 
-				Bitmap imageT = new Bitmap(localdir);
+				Bitmap imageT = new Bitmap(sourceFile);
 
 				if(imageT.PixelFormat != System.Drawing.Imaging.PixelFormat.Format8bppIndexed)
 				{
@@ -341,7 +341,7 @@ namespace BELLERO
 				}
 
 				//create package, once the picture is known to fit it
-				ZipOutputStream package = new  ZipOutputStream(File.Create(Path.ChangeExtension(localdir,FileExtension)));
+				ZipOutputStream package = new  ZipOutputStream(File.Create(Path.ChangeExtension(sourceFile,FileExtension)));
 				package.SetLevel(6);
 
 				// With nothing selected all sizes are zero, but the button stays disabled until a
@@ -357,8 +357,8 @@ namespace BELLERO
 						Bitmap CroppedImage = imageT.Clone(CropRect,imageT.PixelFormat);
 
 						string name;
-						name =System.IO.Directory.GetParent(localdir).FullName+Path.DirectorySeparatorChar;
-						name+=Path.GetFileNameWithoutExtension(localdir)+"_"+i+"_"+j+".gif";
+						name =System.IO.Directory.GetParent(sourceFile).FullName+Path.DirectorySeparatorChar;
+						name+=Path.GetFileNameWithoutExtension(sourceFile)+"_"+i+"_"+j+".gif";
 
 						// Each tile is first written to a temporary GIF beside the source, then
 						// read back as the bytes of the zip entry, and is deleted afterwards.
@@ -372,18 +372,18 @@ namespace BELLERO
 
 						// Entry names are column_line, so i counts horizontal position and j
 						// vertical.
-						ZipEntry ze2 = new ZipEntry(i+"_"+j+".gif");
-						ze2.DateTime = System.DateTime.Now;
-						ze2.Size = fs.Length;
+						ZipEntry entry = new ZipEntry(i+"_"+j+".gif");
+						entry.DateTime = System.DateTime.Now;
+						entry.Size = fs.Length;
 						fs.Close();
 					
 						// The same Crc32 object serves every entry, so it must be reset before
 						// each tile or the checksums would add up.
 						crc.Reset();
 						crc.Update(ffile);
-						ze2.Crc  = crc.Value;
+						entry.Crc  = crc.Value;
 
-						package.PutNextEntry(ze2);
+						package.PutNextEntry(entry);
 						package.Write(ffile, 0, ffile.Length);
 
 						System.IO.File.Delete(name);

@@ -40,7 +40,7 @@ namespace BELLERO.Components
     private void OnTextChanged(object sender, System.EventArgs e)
     {
       TextBoxNumeric tb = (TextBoxNumeric)sender;
-      string sb = "";
+      string digits = "";
       try
       {
         string s = tb.Text;
@@ -50,7 +50,7 @@ namespace BELLERO.Components
         {
           if (Char.IsDigit(c))
           {
-            sb += c;
+            digits += c;
           }
           else
           {
@@ -58,7 +58,7 @@ namespace BELLERO.Components
           }
         }
 
-        if (sb.Length > 0)
+        if (digits.Length > 0)
         {
           this.errorProvider.SetError(this, "");
         }
@@ -72,7 +72,7 @@ namespace BELLERO.Components
       {
         // Setting Text fires TextChanged again. That second pass sees only digits, so it updates
         // the error flag without throwing.
-        tb.Text = sb;
+        tb.Text = digits;
         // Moves the caret to the end after the text is replaced.
         tb.SelectionStart = tb.TextLength;
       }

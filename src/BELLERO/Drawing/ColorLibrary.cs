@@ -22,16 +22,16 @@ namespace BELLERO.Drawing
 		public static Color Offset(Color color, int RedOffset, int GreenOffset, int BlueOffset)
 		{
 
-			int i1 = color.R + RedOffset;
-			int i2 = color.G + GreenOffset;
-			int i3 = color.B + BlueOffset;
+			int red = color.R + RedOffset;
+			int green = color.G + GreenOffset;
+			int blue = color.B + BlueOffset;
 
-			RGB_Range(ref i1);
-			RGB_Range(ref i2);
-			RGB_Range(ref i3);
+			RGB_Range(ref red);
+			RGB_Range(ref green);
+			RGB_Range(ref blue);
 
 			// Alpha is always 255, so any transparency in the input colour is dropped.
-			return Color.FromArgb(255, i1, i2, i3);
+			return Color.FromArgb(255, red, green, blue);
 
 		}
 

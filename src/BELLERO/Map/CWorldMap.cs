@@ -165,8 +165,8 @@ namespace BELLERO.Map
 		public void SetRelief(int BrushSize, Point point, CSquare.eRelief relief)
 		{
 			Point[] pointArray = CIsoLibrary.GetInRange(point, BrushSize);
-			foreach(Point point2 in pointArray)
-				SetRelief(point2, relief);
+			foreach(Point brushPoint in pointArray)
+				SetRelief(brushPoint, relief);
 		}
 
 		public void SetRelief(Point point, CSquare.eRelief relief)
@@ -197,8 +197,8 @@ namespace BELLERO.Map
 		public void SetVegetation(int BrushSize, Point point, CSquare.eVegetation vegetation)
 		{
 			Point[] pointArray = CIsoLibrary.GetInRange(point, BrushSize);
-			foreach(Point point2 in pointArray)
-				SetVegetation(point2, vegetation);
+			foreach(Point brushPoint in pointArray)
+				SetVegetation(brushPoint, vegetation);
 		}
 
 		public void SetVegetation(Point point, CSquare.eVegetation vegetation)
@@ -241,8 +241,8 @@ namespace BELLERO.Map
 		public void SetFarming(int BrushSize, Point point, ushort farmingLevel)
 		{
 			Point[] pointArray = CIsoLibrary.GetInRange(point, BrushSize);
-			foreach(Point point2 in pointArray)
-				SetFarming(point2, farmingLevel);
+			foreach(Point brushPoint in pointArray)
+				SetFarming(brushPoint, farmingLevel);
 		}
 
 
@@ -310,8 +310,8 @@ namespace BELLERO.Map
 		public void SetVillages(int BrushSize, Point point, CSquare.eVillages village)
 		{
 			Point[] pointArray = CIsoLibrary.GetInRange(point, BrushSize);
-			foreach(Point point2 in pointArray)
-				SetVillages(point2, village);
+			foreach(Point brushPoint in pointArray)
+				SetVillages(brushPoint, village);
 		}
 
 		public void SetVillages(Point point, CSquare.eVillages village)
@@ -354,8 +354,8 @@ namespace BELLERO.Map
 		public void SetVisibility(int BrushSize, Point point, CSquare.eVisibility visibility)
 		{
 			Point[] pointArray = CIsoLibrary.GetInRange(point, BrushSize);
-			foreach(Point point2 in pointArray)
-				SetVisibility(point2, visibility);
+			foreach(Point brushPoint in pointArray)
+				SetVisibility(brushPoint, visibility);
 		}
 
 		public void SetVisibility(Point point, CSquare.eVisibility visibility)
@@ -372,8 +372,8 @@ namespace BELLERO.Map
 		public void SetBackground(int BrushSize, Point point, CSquare.eBackground background)
 		{
 			Point[] pointArray = CIsoLibrary.GetInRange(point, BrushSize);
-			foreach(Point point2 in pointArray)
-				SetBackground(point2, background);
+			foreach(Point brushPoint in pointArray)
+				SetBackground(brushPoint, background);
 		}
 
 		public void SetBackground(Point point, CSquare.eBackground background)

@@ -26,16 +26,16 @@ namespace BELLERO.Tile
       bool Mouth = false;
       // Counts the corners with no river at all, so a value of 3 means exactly one corner carries
       // water.
-      int WaterFlowCount = 0;
+      int DryCornerCount = 0;
 
       if (NW == CSquare.eRiver.None)
-        WaterFlowCount++;
+        DryCornerCount++;
       if (SE == CSquare.eRiver.None)
-        WaterFlowCount++;
+        DryCornerCount++;
       if (SW == CSquare.eRiver.None)
-        WaterFlowCount++;
+        DryCornerCount++;
       if (NE == CSquare.eRiver.None)
-        WaterFlowCount++;
+        DryCornerCount++;
 
       if (NW == CSquare.eRiver.Delta ||
           SE == CSquare.eRiver.Delta ||
@@ -56,7 +56,7 @@ namespace BELLERO.Tile
           // A single water corner always uses the plain river sheet. Squares where the river
           // passes through alternate between the two sheets by map parity to break repetition,
           // e.g. line 4 with column 6 gives 10, which is even, so the plain sheet is used.
-          if (WaterFlowCount == 3)
+          if (DryCornerCount == 3)
             RiverCanvas = CRiverCanvasArray.eIndex.MajorRiver;
           else
           {
@@ -78,7 +78,7 @@ namespace BELLERO.Tile
             RiverCanvas = CRiverCanvasArray.eIndex.MinorRiver_Delta;
           else
           {
-            if (WaterFlowCount == 3)
+            if (DryCornerCount == 3)
               RiverCanvas = CRiverCanvasArray.eIndex.MinorRiver;
             else
             {
@@ -550,9 +550,9 @@ namespace BELLERO.Tile
       this.TileArray = new CBackgroundTile[ViewSize.Height, ViewSize.Width];
 
       #region Initialise Tiles
-      for (int w = 0; w < ViewSize.Height; w++)
-        for (int h = 0; h < ViewSize.Width; h++)
-          this.TileArray[w, h] = new CBackgroundTile();
+      for (int h = 0; h < ViewSize.Height; h++)
+        for (int w = 0; w < ViewSize.Width; w++)
+          this.TileArray[h, w] = new CBackgroundTile();
       #endregion
 
       #region Create Tiles
@@ -697,36 +697,33 @@ namespace BELLERO.Tile
           {
             Point pos = new Point(column, row);
             Point d;
-            CSquare.eRelief TopSquare, LeftSquare, RightSquare, BottomSquare;
+            CSquare.eRelief SW, SE, NW, NE;
             CSquare.eBackground TopBg, LeftBg, RightBg, BottomBg;
             bool Coast;
 
-            // Relief neighbours are passed under swapped names: SW is given as Top, SE as Left, NW
-            // as Right and NE as Bottom. The background names are rotated the same way.
-            // SelectTileRelief and SelectSprite depend on this exact order.
             d = CIsoLibrary.GetSW(pos);
-            TopSquare = CIsoLibrary.Error(d) ? CSquare.eRelief.None : worldMap.GetSquare(d).relief;
+            SW = CIsoLibrary.Error(d) ? CSquare.eRelief.None : worldMap.GetSquare(d).relief;
             
             d = CIsoLibrary.GetSE(pos);
-            LeftSquare = CIsoLibrary.Error(d) ? CSquare.eRelief.None : worldMap.GetSquare(d).relief;
+            SE = CIsoLibrary.Error(d) ? CSquare.eRelief.None : worldMap.GetSquare(d).relief;
             
             d = CIsoLibrary.GetNW(pos);
-            RightSquare = CIsoLibrary.Error(d) ? CSquare.eRelief.None : worldMap.GetSquare(d).relief;
+            NW = CIsoLibrary.Error(d) ? CSquare.eRelief.None : worldMap.GetSquare(d).relief;
             
             d = CIsoLibrary.GetNE(pos);
-            BottomSquare = CIsoLibrary.Error(d) ? CSquare.eRelief.None : worldMap.GetSquare(d).relief;
+            NE = CIsoLibrary.Error(d) ? CSquare.eRelief.None : worldMap.GetSquare(d).relief;
             
             d = CIsoLibrary.GetTop(pos);
-            BottomBg = CIsoLibrary.Error(d) ? CSquare.eBackground.Outside : worldMap.GetSquare(d).background;
-            
-            d = CIsoLibrary.GetLeft(pos);
             TopBg = CIsoLibrary.Error(d) ? CSquare.eBackground.Outside : worldMap.GetSquare(d).background;
             
-            d = CIsoLibrary.GetRight(pos);
+            d = CIsoLibrary.GetLeft(pos);
             LeftBg = CIsoLibrary.Error(d) ? CSquare.eBackground.Outside : worldMap.GetSquare(d).background;
             
-            d = CIsoLibrary.GetBottom(pos);
+            d = CIsoLibrary.GetRight(pos);
             RightBg = CIsoLibrary.Error(d) ? CSquare.eBackground.Outside : worldMap.GetSquare(d).background;
+            
+            d = CIsoLibrary.GetBottom(pos);
+            BottomBg = CIsoLibrary.Error(d) ? CSquare.eBackground.Outside : worldMap.GetSquare(d).background;
             
             // The square counts as coastal when any of its four edge neighbours has a Coast
             // background.
@@ -734,25 +731,25 @@ namespace BELLERO.Tile
                     RightBg == CSquare.eBackground.Coast || TopBg == CSquare.eBackground.Coast);
 
             // Annule les reliefs qui ont une rivière dessus
-            if (worldMap.GetSquare(pos).river[1] != CSquare.eRiver.None) RightSquare = CSquare.eRelief.None;
+            if (worldMap.GetSquare(pos).river[1] != CSquare.eRiver.None) NW = CSquare.eRelief.None;
             // Relief on a side that carries a river is dropped so the river is not covered by
             // relief edges. The river side indices are 1=NW, 3=NE, 0=SW, 2=SE, matching the
             // fortification order.
-            if (worldMap.GetSquare(pos).river[3] != CSquare.eRiver.None) BottomSquare = CSquare.eRelief.None;
-            if (worldMap.GetSquare(pos).river[0] != CSquare.eRiver.None) TopSquare = CSquare.eRelief.None;
-            if (worldMap.GetSquare(pos).river[2] != CSquare.eRiver.None) LeftSquare = CSquare.eRelief.None;
+            if (worldMap.GetSquare(pos).river[3] != CSquare.eRiver.None) NE = CSquare.eRelief.None;
+            if (worldMap.GetSquare(pos).river[0] != CSquare.eRiver.None) SW = CSquare.eRelief.None;
+            if (worldMap.GetSquare(pos).river[2] != CSquare.eRiver.None) SE = CSquare.eRelief.None;
 
 
             #region relief
             this.ReliefTileArray[h, w].SelectTileRelief(worldMap.SquareArray[row, column].background,
                                                     worldMap.SquareArray[row, column].relief,
                                                     worldMap.SquareArray[row, column].vegetation,
-                                                    TopSquare, LeftSquare, BottomSquare, RightSquare, Coast, row,
+                                                    SW, SE, NE, NW, Coast, row,
                                                     column);
             #endregion
 
             #region fortification
-            this.FortificationTileArray[h, w].SelectSprite(worldMap.GetSquare(pos), RightSquare, BottomSquare, LeftSquare, TopSquare);
+            this.FortificationTileArray[h, w].SelectSprite(worldMap.GetSquare(pos), NW, NE, SE, SW);
             #endregion
           }
         }

@@ -246,15 +246,15 @@ namespace BELLERO.Tile
 
 			// Sprites with index 12 or above are raised 20 pixels instead of 4, which depends on
 			// the eIndex numbering.
-			int y = 4;
+			int yOffset = 4;
 			if ((int)ReliefCanvas >= 12)
-				y = 20;
+				yOffset = 20;
 
 			// Uses the same 64-pixel grid as the ground tile, but here the 32-pixel drop applies
-			// to even columns. For example, line 2, column 4 with y = 20 gives x = 192 and y = 128
+			// to even columns. For example, line 2, column 4 with yOffset = 20 gives x = 192 and y = 128
 			// - 20 - 32 + 32 = 108.
 			int PosX = columnMap * 64 - 64;
-			int PosY = lineMap * 64 - y - 32;
+			int PosY = lineMap * 64 - yOffset - 32;
 			if (columnMap % 2 == 0)
 				PosY += 32;
 

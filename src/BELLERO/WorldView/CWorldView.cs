@@ -332,25 +332,25 @@ namespace BELLERO.WorldView
             Graphics g = Graphics.FromImage(this.pBackBuffer);
             Pen MyPenLeftRightGrid = new Pen(Color.Red);
             Pen MyPenOverOnGrid = new Pen(Color.Green);
-            Int32 iTileHeight = background.GridSize.Height;
-            Int32 iTileWidth = background.GridSize.Width;
+            Int32 gridHeight = background.GridSize.Height;
+            Int32 gridWidth = background.GridSize.Width;
             // The grid spacing is fixed at 128x64 pixels, the same block size FindMapTile uses.
             Int32 g_height = 64;
             Int32 g_width = 128;
 
             // LeftRightGrid
             // left-top to bottom-right diagonal lines
-            for (Int32 i = 0; i < iTileWidth + iTileHeight; i++)
+            for (Int32 i = 0; i < gridWidth + gridHeight; i++)
             {
                 Point FromP = new Point(g_width * i, 0);
                 Point DestP = new Point(0, g_height * i);
                 g.DrawLine(MyPenLeftRightGrid, FromP, DestP);
             }
             // right-top to bottom-left lines
-            for (Int32 i = 0; i < 2 * iTileWidth + iTileHeight; i++)
+            for (Int32 i = 0; i < 2 * gridWidth + gridHeight; i++)
             {
-                Point FromP = new Point((iTileWidth + iTileHeight - i) * g_width, 0);
-                Point DestP = new Point((iTileWidth + iTileHeight) * g_width, g_height * i);
+                Point FromP = new Point((gridWidth + gridHeight - i) * g_width, 0);
+                Point DestP = new Point((gridWidth + gridHeight) * g_width, g_height * i);
                 g.DrawLine(MyPenLeftRightGrid, FromP, DestP);
             }
             MyPenLeftRightGrid.Dispose();
