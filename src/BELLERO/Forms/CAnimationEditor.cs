@@ -991,11 +991,9 @@ namespace BELLERO.Forms
 			openFileDialog1.Filter = "Units animation(*.gfx_unit)| *.Gfx_Unit";
 			openFileDialog1.FilterIndex = 1 ;
 			openFileDialog1.RestoreDirectory = false ;
-			String filter;
 			// The dialog opens under the Gfx\Units folder of the current working directory.
 			// Earlier loads reset that directory to the startup path.
-			filter = Directory.GetCurrentDirectory()+"\\Gfx\\Units";
-			openFileDialog1.InitialDirectory = filter;
+			openFileDialog1.InitialDirectory = Directory.GetCurrentDirectory()+"\\Gfx\\Units";
 			if (openFileDialog1.ShowDialog() == DialogResult.OK)
 			{
 				Directory.SetCurrentDirectory(Application.StartupPath);
@@ -1018,9 +1016,7 @@ namespace BELLERO.Forms
 			openFileDialog1.Filter = "Units graphics(*.bmp)|*.bmp|Units animation(*.gfx_unit)| *.Gfx_Unit";
 			openFileDialog1.FilterIndex = 1 ;
 			openFileDialog1.RestoreDirectory = false ;
-			String filter;
-			filter = Directory.GetCurrentDirectory()+"\\Gfx\\Units";
-			openFileDialog1.InitialDirectory = filter;
+			openFileDialog1.InitialDirectory = Directory.GetCurrentDirectory()+"\\Gfx\\Units";
 			if (openFileDialog1.ShowDialog() == DialogResult.OK)
 			{
 				this.comboBoxNbFrames.Enabled = true;
@@ -1069,9 +1065,9 @@ namespace BELLERO.Forms
 					// Lowering a NumericUpDown maximum clamps its value and fires ValueChanged,
 					// which writes back into the animation. The copies restore the loaded values
 					// afterwards.
-					Point min;
+					Point center;
 					UInt16 zoom;
-					min = animation.Center;
+					center = animation.Center;
 					zoom = animation.ZoomFactor;
 
 					// A loaded animation has a fixed frame count. The combo becomes a
@@ -1097,8 +1093,8 @@ namespace BELLERO.Forms
 						this.radioButtonNoFactionColor.Checked = true;
 					}
 
-					numericUpDownCenterX.Value = min.X;
-					numericUpDownCenterY.Value = min.Y;
+					numericUpDownCenterX.Value = center.X;
+					numericUpDownCenterY.Value = center.Y;
 					numericUpDownScale.Value = zoom;
 
 					this.checkBoxRotation.Checked = animation.Rotation;
@@ -1138,7 +1134,7 @@ namespace BELLERO.Forms
 				return;
 
 			this.comboBoxFrameFilter.SelectedIndex = 0;
-			this.comboBoxFrameFilter.Enabled = this.comboBoxFrameFilter.Enabled = this.numericUpDownFrom.Enabled = this.numericUpDownTo.Enabled = this.buttonSavePackage.Enabled;
+			this.comboBoxFrameFilter.Enabled = this.numericUpDownFrom.Enabled = this.numericUpDownTo.Enabled = this.buttonSavePackage.Enabled;
 			this.UpdateFrames();
 
 			this.textBoxHeight.Text = animation.FrameSize.Height.ToString();
@@ -1215,22 +1211,22 @@ namespace BELLERO.Forms
 				int val = trackBarFrames.Value + 1;
 				// This is the offset of the next frame from the start of the range. The filter
 				// steps relative to From, not to frame 0.
-				int strgo = (int)(val - numericUpDownFrom.Value);
+				int offset = (int)(val - numericUpDownFrom.Value);
 
 				// filter
 				if (this.comboBoxFrameFilter.SelectedIndex + 1 == 2) {
 					// With the "1 / 2 frames" filter, an odd offset is skipped. From 0 at frame 0
 					// gives val 1, offset 1, so it jumps to frame 2. Only frames at even offsets
 					// from From get shown.
-					if (strgo % (this.comboBoxFrameFilter.SelectedIndex+1) == 1)
+					if (offset % (this.comboBoxFrameFilter.SelectedIndex+1) == 1)
 						val = trackBarFrames.Value + 2;
 				}
 				else if (this.comboBoxFrameFilter.SelectedIndex + 1 == 3) {
 					// With the "1 / 3 frames" filter, offset 1 jumps 3 and offset 2 jumps 2. From
 					// frame 0 the next shown frame is 3.
-					if (strgo % (this.comboBoxFrameFilter.SelectedIndex+1) == 1)
+					if (offset % (this.comboBoxFrameFilter.SelectedIndex+1) == 1)
 						val = trackBarFrames.Value + 3;
-					if (strgo % (this.comboBoxFrameFilter.SelectedIndex+1) == 2)
+					if (offset % (this.comboBoxFrameFilter.SelectedIndex+1) == 2)
 						val = trackBarFrames.Value + 2;
 				}
 				
@@ -1256,17 +1252,17 @@ namespace BELLERO.Forms
 				return;
 			}
 
-			int newX = e.X - pictureBoxAnimationPreview.Width/2;
-			int newY = e.Y - pictureBoxAnimationPreview.Height/2;
+			int offsetX = e.X - pictureBoxAnimationPreview.Width/2;
+			int offsetY = e.Y - pictureBoxAnimationPreview.Height/2;
 			// Moves that would leave the center spin-box range are ignored. Paint copies Center
 			// into those spin boxes, and a NumericUpDown rejects values outside its range.
-			if (animation.Center.X + newX > numericUpDownCenterX.Maximum || animation.Center.X + newX < numericUpDownCenterX.Minimum) 
+			if (animation.Center.X + offsetX > numericUpDownCenterX.Maximum || animation.Center.X + offsetX < numericUpDownCenterX.Minimum) 
 				return;
-			if (animation.Center.Y + newY > numericUpDownCenterY.Maximum || animation.Center.Y + newY < numericUpDownCenterY.Minimum) 
+			if (animation.Center.Y + offsetY > numericUpDownCenterY.Maximum || animation.Center.Y + offsetY < numericUpDownCenterY.Minimum) 
 				return;
 
 			// The spin boxes are not set here. The repaint writes the new center into them.
-			animation.Center = new Point(animation.Center.X + newX, animation.Center.Y + newY);
+			animation.Center = new Point(animation.Center.X + offsetX, animation.Center.Y + offsetY);
 			pictureBoxAnimationPreview.Invalidate();
 		}
 
@@ -1304,11 +1300,11 @@ namespace BELLERO.Forms
 				return;
 			}
 
-			int newX = e.X - pictureBoxAnimationPreview.Width/2;
-			int newY = e.Y - pictureBoxAnimationPreview.Height/2;
-			if (animation.Center.X + newX > numericUpDownCenterX.Maximum || animation.Center.X + newX < numericUpDownCenterX.Minimum) 
+			int offsetX = e.X - pictureBoxAnimationPreview.Width/2;
+			int offsetY = e.Y - pictureBoxAnimationPreview.Height/2;
+			if (animation.Center.X + offsetX > numericUpDownCenterX.Maximum || animation.Center.X + offsetX < numericUpDownCenterX.Minimum) 
 				return;
-			if (animation.Center.Y + newY > numericUpDownCenterY.Maximum || animation.Center.Y + newY < numericUpDownCenterY.Minimum) 
+			if (animation.Center.Y + offsetY > numericUpDownCenterY.Maximum || animation.Center.Y + offsetY < numericUpDownCenterY.Minimum) 
 				return;
 
 			this.pictureBoxAnimationPreview.Cursor = Cursors.Cross; 
@@ -1425,22 +1421,22 @@ namespace BELLERO.Forms
 			if (checkBoxTile.Checked) {
 				// A 128x64 tile diamond centered on the preview middle (150,150) shows the ground
 				// footprint. Both diagonals are drawn too.
-				Point top		= new Point(150-64,150);
-				Point center	= new Point(150,150-32);
+				Point left		= new Point(150-64,150);
+				Point top		= new Point(150,150-32);
 				Point right		= new Point(150+64,150);
 				Point bottom	= new Point(150,150+32);
-				drawSurface.DrawLine(pen, top, center);
-				drawSurface.DrawLine(pen, center, right);
-				drawSurface.DrawLine(pen, right, bottom);
-				drawSurface.DrawLine(pen, bottom, top);
+				drawSurface.DrawLine(pen, left, top);
 				drawSurface.DrawLine(pen, top, right);
-				drawSurface.DrawLine(pen, center, bottom);
+				drawSurface.DrawLine(pen, right, bottom);
+				drawSurface.DrawLine(pen, bottom, left);
+				drawSurface.DrawLine(pen, left, right);
+				drawSurface.DrawLine(pen, top, bottom);
 			}
 
 			// draw unit reference
 			if (animationReference != null && checkBoxReference.Checked) {
 				Point center;
-				Bitmap frame = this.animationReference.GetFrame((BELLERO.Units.UnitAnimation.Orientation)this.pictureBoxOrientation.CurrentOrientation, 0, buttonColor.BackColor, out center);
+				Bitmap frame = this.animationReference.GetFrame(this.pictureBoxOrientation.CurrentOrientation, 0, buttonColor.BackColor, out center);
 				// The reference frame 0 is placed so its center lands on the preview middle. This
 				// lines it up with the edited animation for comparison.
 				int x = 150 - center.X;
@@ -1461,7 +1457,7 @@ namespace BELLERO.Forms
 				this.numericUpDownCenterY.Value = animation.Center.Y;
 
 				ushort index = (ushort)this.trackBarFrames.Value;
-				Bitmap frame = animation.GetFrame((UnitAnimation.Orientation)this.pictureBoxOrientation.CurrentOrientation, index, buttonColor.BackColor, out center);
+				Bitmap frame = animation.GetFrame(this.pictureBoxOrientation.CurrentOrientation, index, buttonColor.BackColor, out center);
 				this.labelFrameNb.Text = "Frame "+index+" / "+(animation.NumberOfFrames-1);
 
 				if (frame != null) {

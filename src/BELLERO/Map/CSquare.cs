@@ -131,8 +131,8 @@ namespace BELLERO.Map
         public ushort harbourLevel;
 
         /// <summary>
-        /// Eight road slots, twice the four border slots; the shown code gives no mapping from
-        /// index to direction.
+        /// Eight road slots, one per CIsoLibrary.Direction (N to NW), indexed by the direction's
+        /// value.
         /// </summary>
         public ushort[] roads = new ushort[8];
 
@@ -169,7 +169,7 @@ namespace BELLERO.Map
         {
             get
             {
-                return (((this.village == eVillages.AmericanLevel1) || (this.village == eVillages.AmericanLevel2)) || (this.village == eVillages.AmericanLevel3)) || (this.village == eVillages.AmericanLevel4);
+                return (this.village == eVillages.AmericanLevel1) || (this.village == eVillages.AmericanLevel2) || (this.village == eVillages.AmericanLevel3) || (this.village == eVillages.AmericanLevel4);
             }
         }
 
@@ -177,7 +177,7 @@ namespace BELLERO.Map
         {
             get
             {
-                return (((this.village == eVillages.ArabLevel1) || (this.village == eVillages.ArabLevel2)) || (this.village == eVillages.ArabLevel3)) || (this.village == eVillages.ArabLevel4);
+                return (this.village == eVillages.ArabLevel1) || (this.village == eVillages.ArabLevel2) || (this.village == eVillages.ArabLevel3) || (this.village == eVillages.ArabLevel4);
             }
         }
 
@@ -185,7 +185,7 @@ namespace BELLERO.Map
         {
             get
             {
-                return (((this.village == eVillages.AsianLevel1) || (this.village == eVillages.AsianLevel2)) || (this.village == eVillages.AsianLevel3)) || (this.village == eVillages.AsianLevel4);
+                return (this.village == eVillages.AsianLevel1) || (this.village == eVillages.AsianLevel2) || (this.village == eVillages.AsianLevel3) || (this.village == eVillages.AsianLevel4);
             }
         }
 
@@ -193,7 +193,7 @@ namespace BELLERO.Map
         {
             get
             {
-                return (((this.village == eVillages.EuropeanLevel1) || (this.village == eVillages.EuropeanLevel2)) || (this.village == eVillages.EuropeanLevel3)) || (this.village == eVillages.EuropeanLevel4);
+                return (this.village == eVillages.EuropeanLevel1) || (this.village == eVillages.EuropeanLevel2) || (this.village == eVillages.EuropeanLevel3) || (this.village == eVillages.EuropeanLevel4);
             }
         }
 
@@ -201,7 +201,7 @@ namespace BELLERO.Map
         {
             get
             {
-                return (((this.village == eVillages.MediterraneanLevel1) || (this.village == eVillages.MediterraneanLevel2)) || (this.village == eVillages.MediterraneanLevel3)) || (this.village == eVillages.MediterraneanLevel4);
+                return (this.village == eVillages.MediterraneanLevel1) || (this.village == eVillages.MediterraneanLevel2) || (this.village == eVillages.MediterraneanLevel3) || (this.village == eVillages.MediterraneanLevel4);
             }
         }
 
@@ -247,38 +247,38 @@ namespace BELLERO.Map
         {
             get
             {
-                string ObjectValue = "";
+                string backgroundName = "";
                 switch (this.background)
                 {
                     case eBackground.Outside:
-                        ObjectValue = "Outside";
+                        backgroundName = "Outside";
                         break;
                     case eBackground.Grassland:
-                        ObjectValue = "Grassland";
+                        backgroundName = "Grassland";
                         break;
                     case eBackground.Desert:
-                        ObjectValue = "Desert";
+                        backgroundName = "Desert";
                         break;
                     case eBackground.Plain:
-                        ObjectValue = "Plain";
+                        backgroundName = "Plain";
                         break;
                     case eBackground.Tundra:
-                        ObjectValue = "Tundra";
+                        backgroundName = "Tundra";
                         break;
                     case eBackground.Coast:
-                        ObjectValue = "Coast";
+                        backgroundName = "Coast";
                         break;
                     case eBackground.Sea:
-                        ObjectValue = "Sea";
+                        backgroundName = "Sea";
                         break;
                     case eBackground.Ocean:
-                        ObjectValue = "Ocean";
+                        backgroundName = "Ocean";
                         break;
                     default:
-                        ObjectValue = "Outside";
+                        backgroundName = "Outside";
                         break;
                 }
-                return ObjectValue;
+                return backgroundName;
             }
         }
 
@@ -478,32 +478,32 @@ namespace BELLERO.Map
             get
             {
                 // Flat land has the enum name None but is displayed as "Flat".
-                string ObjectValue = "";
+                string reliefName = "";
                 switch (this.relief)
                 {
                     case eRelief.Outside:
-                        ObjectValue = "Outside";
+                        reliefName = "Outside";
                         break;
                     case eRelief.None:
-                        ObjectValue = "Flat";
+                        reliefName = "Flat";
                         break;
                     case eRelief.Hill:
-                        ObjectValue = "Hill";
+                        reliefName = "Hill";
                         break;
                     case eRelief.Mountain:
-                        ObjectValue = "Mountain";
+                        reliefName = "Mountain";
                         break;
                     case eRelief.HighMountain:
-                        ObjectValue = "High Mountain";
+                        reliefName = "High Mountain";
                         break;
                     case eRelief.Volcano:
-                        ObjectValue = "Volcano";
+                        reliefName = "Volcano";
                         break;
                     default:
-                        ObjectValue = "Outside";
+                        reliefName = "Outside";
                         break;
                 }
-                return ObjectValue;
+                return reliefName;
             }
         }
 
@@ -511,35 +511,35 @@ namespace BELLERO.Map
         {
             get
             {
-                string ObjectValue = "";
+                string vegetationName = "";
                 switch (this.vegetation)
                 {
                     case eVegetation.Outside:
-                        ObjectValue = "Outside";
+                        vegetationName = "Outside";
                         break;
                     case eVegetation.None:
-                        ObjectValue = "None";
+                        vegetationName = "None";
                         break;
                     case eVegetation.Forest:
-                        ObjectValue = "Forest";
+                        vegetationName = "Forest";
                         break;
                     case eVegetation.PineForest:
-                        ObjectValue = "Pine forest";
+                        vegetationName = "Pine forest";
                         break;
                     case eVegetation.Jungle:
-                        ObjectValue = "Jungle";
+                        vegetationName = "Jungle";
                         break;
                     case eVegetation.Marsh:
-                        ObjectValue = "Marsh";
+                        vegetationName = "Marsh";
                         break;
                     case eVegetation.Swamp:
-                        ObjectValue = "Swamp";
+                        vegetationName = "Swamp";
                         break;
                     default:
-                        ObjectValue = "Outside";
+                        vegetationName = "Outside";
                         break;
                 }
-                return ObjectValue;
+                return vegetationName;
             }
         }
 
