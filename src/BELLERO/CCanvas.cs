@@ -32,7 +32,7 @@ namespace BELLERO
 			public virtual void SetPictureFile(string FileName)
 			{
 				// Load from package
-				Tile.GraphicsPackage package = new GraphicsPackage();
+				GraphicsPackage package = new GraphicsPackage();
 
 				if (package.Open(FileName))
 				{

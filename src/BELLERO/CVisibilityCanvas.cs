@@ -61,7 +61,7 @@ namespace BELLERO
 				else
 				{
 					// Load from package
-					Tile.GraphicsPackage package = new GraphicsPackage();
+					GraphicsPackage package = new GraphicsPackage();
 
 					if (package.Open(FileName))
 					{

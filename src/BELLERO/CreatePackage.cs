@@ -366,8 +366,7 @@ namespace BELLERO
 						CroppedImage.Dispose();
 
 						FileStream fs = File.OpenRead(name);
-						// The checked cast makes an oversized file throw rather than wrap.
-						byte[] ffile = new byte[checked((uint) fs.Length)];
+						byte[] ffile = new byte[fs.Length];
 						fs.Read(ffile, 0, ffile.Length);
 
 						// Entry names are column_line, so i counts horizontal position and j

@@ -49,7 +49,7 @@ namespace BELLERO.Tile
           SW == CSquare.eRiver.MajorRiver ||
           NE == CSquare.eRiver.MajorRiver)
       {
-        if (Mouth != false)
+        if (Mouth)
           RiverCanvas = CRiverCanvasArray.eIndex.MajorRiver_Delta;
         else
         {
@@ -74,7 +74,7 @@ namespace BELLERO.Tile
             SW == CSquare.eRiver.MinorRiver ||
             NE == CSquare.eRiver.MinorRiver)
         {
-          if (Mouth != false)
+          if (Mouth)
             RiverCanvas = CRiverCanvasArray.eIndex.MinorRiver_Delta;
           else
           {
@@ -215,7 +215,7 @@ namespace BELLERO.Tile
       y = lineMap * 64 - 46;
       if (columnMap % 2 == 0) y += 32;
 
-      if (Top == true)
+      if (Top)
       {
         if (fortificationCanvas_NW >= 0)
           if (fortificationCanvasArray[fortificationCanvas_NW].TilesArray[0, Relief_NW ? 1 : 0] != null)

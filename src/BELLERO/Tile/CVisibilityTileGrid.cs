@@ -111,7 +111,6 @@ namespace BELLERO.Tile
                         CSquare.eVisibility eLeftVisibility;
                         CSquare.eVisibility eRightVisibility;
                         CSquare.eVisibility eBottomVisibility;
-                        CSquare pSquare;
 
                         // A neighbour that CIsoLibrary reports as an error counts as Unknown and
                         // is never looked up in the map.

@@ -333,7 +333,7 @@ namespace BELLERO.Tile
 		// Functions
 		public static void SetRules()
 		{
-			int farmingArrayCount = (int)FarmingRules.FarmingLevelArray.Count;
+			int farmingArrayCount = FarmingRules.FarmingLevelArray.Count;
 			// The second dimension is fixed at 3 to match the three eIndex terrains; columns 0, 1
 			// and 2 must stay Grassland, Plains and Desert.
 			farmingCanvasArray = new CFarmingCanvas[farmingArrayCount, 3];
@@ -586,7 +586,7 @@ namespace BELLERO.Tile
 		{
 			// One canvas per road level, in RoadLevelArray order; the indexer bounds on the live
 			// rule count.
-			roadCanvasArray = new CRoadCanvas[(int)RoadRules.RoadLevelArray.Count];
+			roadCanvasArray = new CRoadCanvas[RoadRules.RoadLevelArray.Count];
 
 			for(int iCounter= 0; iCounter<RoadRules.RoadLevelArray.Count; iCounter++)
 			{
@@ -650,9 +650,9 @@ namespace BELLERO.Tile
 			// Top is added on top of the Left value, so Left must be evaluated first; for example
 			// Left Seen and Top Unseen gives column 6 + 1 = 7.
 			if (Top == CSquare.eVisibility.Unseen)
-				column = (ushort) (column + 1);
+				column += 1;
 	    else if (Top == CSquare.eVisibility.Seen)
-        column = (ushort) (column + 2);
+        column += 2;
 
 			// Bottom resets line to 3 or 6 rather than adding, so it has to come before Right;
 			// Bottom Unseen and Right Seen gives line 3 + 2 = 5.
@@ -662,9 +662,9 @@ namespace BELLERO.Tile
         line = 6;
 
 			if (Right == CSquare.eVisibility.Unseen)
-				line = (ushort) (line + 1);
+				line += 1;
 	    else if (Right == CSquare.eVisibility.Seen)
-        line = (ushort) (line + 2);
+        line += 2;
 		}
 
 		public void SelectTileVisibility(CSquare.eVisibility Left, CSquare.eVisibility Right, CSquare.eVisibility Top, CSquare.eVisibility Bottom)

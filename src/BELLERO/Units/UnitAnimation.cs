@@ -321,8 +321,8 @@ namespace BELLERO.Units
                 UAnim.InitialFrameSize = this.InitialFrameSize;
                 UAnim.FrameSize = this.FrameSize;
                 UAnim.NumberOfFrames = this.NumberOfFrames;
-                UAnim.FPS = (UInt16)this.FPS;
-                UAnim.ZoomFactor = (UInt16)this.ZoomFactor;
+                UAnim.FPS = this.FPS;
+                UAnim.ZoomFactor = this.ZoomFactor;
                 UAnim.Rotation = this.Rotation;
                 UAnim.Name = this.Name;
                 UAnim.Version = this.Version;

@@ -252,7 +252,7 @@ namespace BELLERO.WorldView
             column = X / 128;
             int TY = Y - line * 64;
             int TX = X - column * 128;
-            column = (column) * 2;
+            column = column * 2;
             if (TX < 64 && TY < 32)
             {
                 // Each corner test checks whether the point lies outside the central diamond; if
@@ -265,7 +265,7 @@ namespace BELLERO.WorldView
             }
             else if (TX >= 64 && TY < 32)
             {
-                if (TX - 64 > 2 * (TY))
+                if (TX - 64 > 2 * TY)
                 {
                     line = line - 1;
                     column = column + 1;
@@ -302,7 +302,7 @@ namespace BELLERO.WorldView
                 }
                 if (line == 0)
                 {
-                    if (TX < 64 && TY < 32 && TX < 2 * (32 - TY) || TX >= 64 && TY < 32 && TX - 64 > 2 * (TY))
+                    if (TX < 64 && TY < 32 && TX < 2 * (32 - TY) || TX >= 64 && TY < 32 && TX - 64 > 2 * TY)
                     {
                         line = -1;
                     }
