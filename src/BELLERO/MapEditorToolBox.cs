@@ -714,7 +714,7 @@ namespace BELLERO
 				// This runs only when at least one level exists. The default selection is item 1,
 				// the first real level, and its preview comes from canvas entry [0,0], matching
 				// the Index - 1 mapping in menuItemFarming_Click.
-				bitmap = CFarmingCanvasArray.farmingCanvasArray[0,0].TilesArray[0,0];
+				bitmap = CFarmingCanvasArray.farmingCanvasArray[0,(int)CFarmingCanvasArray.eIndex.Grassland].TilesArray[0,0];
 				SelectMenuItem(this.checkBoxFarming, this.contextMenuFarming, this.contextMenuFarming.MenuItems[1], bitmap);
 				this.checkBoxFarming.Enabled = true;
 			}
@@ -902,7 +902,7 @@ namespace BELLERO
 			// Relief, vegetation, river, visibility and terrain menus are fixed lists, and their
 			// buttons are never disabled. The canvas indices here must match the ones used in the
 			// corresponding click handlers for the default item.
-			bitmap = CReliefCanvasArray.reliefCanvasArray[1].TilesArray[0,0];
+			bitmap = CReliefCanvasArray.reliefCanvasArray[(int)CReliefCanvasArray.eIndex.Hills_Grassland].TilesArray[0,0];
 			SelectMenuItem(this.checkBoxRelief, this.contextMenuRelief, this.contextMenuRelief.MenuItems[1], bitmap);
 
 			this.contextMenuVegetation.MenuItems.Clear();
@@ -914,21 +914,21 @@ namespace BELLERO
 			this.contextMenuVegetation.MenuItems.Add("Swamp", new System.EventHandler(menuItemVegetation_Click));
 			// The vegetation previews come from the relief canvas array, not a separate vegetation
 			// array.
-			bitmap = CReliefCanvasArray.reliefCanvasArray[35].TilesArray[2,0];
+			bitmap = CReliefCanvasArray.reliefCanvasArray[(int)CReliefCanvasArray.eIndex.Plain_Forest].TilesArray[2,0];
 			SelectMenuItem(this.checkBoxVegetation, this.contextMenuVegetation, this.contextMenuVegetation.MenuItems[1], bitmap);
 
 			this.contextMenuRivers.MenuItems.Clear();
 			this.contextMenuRivers.MenuItems.Add("None", new System.EventHandler(menuItemRiver_Click));
 			this.contextMenuRivers.MenuItems.Add("Minor river", new System.EventHandler(menuItemRiver_Click));
 			this.contextMenuRivers.MenuItems.Add("Major river", new System.EventHandler(menuItemRiver_Click));
-			bitmap = CRiverCanvasArray.riverCanvasArray[1].TilesArray[1,2];
+			bitmap = CRiverCanvasArray.riverCanvasArray[(int)CRiverCanvasArray.eIndex.MinorRiver].TilesArray[1,2];
 			SelectMenuItem(this.checkBoxRiver, this.contextMenuRivers, this.contextMenuRivers.MenuItems[1], bitmap);
 
 			this.contextMenuVisibility.MenuItems.Clear();
 			this.contextMenuVisibility.MenuItems.Add("Seen", new System.EventHandler(menuItemVisibility_Click));
 			this.contextMenuVisibility.MenuItems.Add("Unseen", new System.EventHandler(menuItemVisibility_Click));
 			this.contextMenuVisibility.MenuItems.Add("Unknown", new System.EventHandler(menuItemVisibility_Click));
-			bitmap = CVisibilityCanvasArray.visibilityCanvasArray[1].TilesArray[0,0];
+			bitmap = CVisibilityCanvasArray.visibilityCanvasArray[(int)CVisibilityCanvasArray.eIndex.Total].TilesArray[0,0];
 			// Visibility starts on item 2, not item 1 like the other menus.
 			SelectMenuItem(this.checkBoxVisibility, this.contextMenuVisibility, this.contextMenuVisibility.MenuItems[2], bitmap);
 
@@ -940,7 +940,7 @@ namespace BELLERO
 			this.contextMenuTerrain.MenuItems.Add("Coast", new System.EventHandler(menuItemTerrain_Click));
 			this.contextMenuTerrain.MenuItems.Add("Sea", new System.EventHandler(menuItemTerrain_Click));
 			this.contextMenuTerrain.MenuItems.Add("Ocean", new System.EventHandler(menuItemTerrain_Click));
-			bitmap = CBackgroundCanvasArray.backgroundCanvasArray[6].TilesArray[4,4];
+			bitmap = CBackgroundCanvasArray.backgroundCanvasArray[(int)CBackgroundCanvasArray.eIndex.GrasslandGrasslandCoast].TilesArray[4,4];
 			// Terrain is selected last. Each SelectMenuItem also calls CheckButton, so the last
 			// call decides which tool button ends up active, and the palette therefore opens with
 			// Terrain active.
@@ -1006,7 +1006,7 @@ namespace BELLERO
 			{
 				// Menu item k maps to farming canvas row k - 1, because item 0 is "None" and
 				// produces the null, cancel-icon path.
-				bitmap = CFarmingCanvasArray.farmingCanvasArray[tmpMenuItem.Index - 1,0].TilesArray[0,0];
+				bitmap = CFarmingCanvasArray.farmingCanvasArray[tmpMenuItem.Index - 1,(int)CFarmingCanvasArray.eIndex.Grassland].TilesArray[0,0];
 			}
 			SelectMenuItem(this.checkBoxFarming, this.contextMenuFarming, tmpMenuItem, bitmap);
 		}
@@ -1111,13 +1111,13 @@ namespace BELLERO
 
 			// Each terrain item takes a hand-picked canvas and tile, and item 0 must stay in step
 			// with the default set in SetRules.
-			if (tmpMenuItem.Index == 0)			bitmap = CBackgroundCanvasArray.backgroundCanvasArray[ 6].TilesArray[4,4];
-			else if (tmpMenuItem.Index == 1)	bitmap = CBackgroundCanvasArray.backgroundCanvasArray[ 5].TilesArray[4,4];
-			else if (tmpMenuItem.Index == 2)	bitmap = CBackgroundCanvasArray.backgroundCanvasArray[ 5].TilesArray[0,0];
-			else if (tmpMenuItem.Index == 3)	bitmap = CBackgroundCanvasArray.backgroundCanvasArray[ 8].TilesArray[0,0];
-			else if (tmpMenuItem.Index == 4)	bitmap = CBackgroundCanvasArray.backgroundCanvasArray[ 0].TilesArray[0,0];
-			else if (tmpMenuItem.Index == 5)	bitmap = CBackgroundCanvasArray.backgroundCanvasArray[ 0].TilesArray[4,4];
-			else if (tmpMenuItem.Index == 6)	bitmap = CBackgroundCanvasArray.backgroundCanvasArray[ 0].TilesArray[8,8];
+			if (tmpMenuItem.Index == 0)			bitmap = CBackgroundCanvasArray.backgroundCanvasArray[(int)CBackgroundCanvasArray.eIndex.GrasslandGrasslandCoast].TilesArray[4,4];
+			else if (tmpMenuItem.Index == 1)	bitmap = CBackgroundCanvasArray.backgroundCanvasArray[(int)CBackgroundCanvasArray.eIndex.DesertPlainCoast].TilesArray[4,4];
+			else if (tmpMenuItem.Index == 2)	bitmap = CBackgroundCanvasArray.backgroundCanvasArray[(int)CBackgroundCanvasArray.eIndex.DesertPlainCoast].TilesArray[0,0];
+			else if (tmpMenuItem.Index == 3)	bitmap = CBackgroundCanvasArray.backgroundCanvasArray[(int)CBackgroundCanvasArray.eIndex.TundraGrasslandCoast].TilesArray[0,0];
+			else if (tmpMenuItem.Index == 4)	bitmap = CBackgroundCanvasArray.backgroundCanvasArray[(int)CBackgroundCanvasArray.eIndex.CoastSeaOcean].TilesArray[0,0];
+			else if (tmpMenuItem.Index == 5)	bitmap = CBackgroundCanvasArray.backgroundCanvasArray[(int)CBackgroundCanvasArray.eIndex.CoastSeaOcean].TilesArray[4,4];
+			else if (tmpMenuItem.Index == 6)	bitmap = CBackgroundCanvasArray.backgroundCanvasArray[(int)CBackgroundCanvasArray.eIndex.CoastSeaOcean].TilesArray[8,8];
 
 			SelectMenuItem(this.checkBoxTerrain, this.contextMenuTerrain, tmpMenuItem, bitmap);
 		}
@@ -1129,10 +1129,10 @@ namespace BELLERO
 
 			// "None" gives a null bitmap, so SetImage overlays or shows the cancel icon.
 			if (tmpMenuItem.Index == 0)			bitmap = null;
-			else if (tmpMenuItem.Index == 1)	bitmap = CReliefCanvasArray.reliefCanvasArray[ 1].TilesArray[0,0] ;
-			else if (tmpMenuItem.Index == 2)	bitmap = CReliefCanvasArray.reliefCanvasArray[12].TilesArray[0,0] ;
-			else if (tmpMenuItem.Index == 3)	bitmap = CReliefCanvasArray.reliefCanvasArray[20].TilesArray[0,0] ;
-			else if (tmpMenuItem.Index == 4)	bitmap = CReliefCanvasArray.reliefCanvasArray[24].TilesArray[0,0] ;
+			else if (tmpMenuItem.Index == 1)	bitmap = CReliefCanvasArray.reliefCanvasArray[(int)CReliefCanvasArray.eIndex.Hills_Grassland].TilesArray[0,0] ;
+			else if (tmpMenuItem.Index == 2)	bitmap = CReliefCanvasArray.reliefCanvasArray[(int)CReliefCanvasArray.eIndex.Mountains_Grassland].TilesArray[0,0] ;
+			else if (tmpMenuItem.Index == 3)	bitmap = CReliefCanvasArray.reliefCanvasArray[(int)CReliefCanvasArray.eIndex.HighMountains_Grassland].TilesArray[0,0] ;
+			else if (tmpMenuItem.Index == 4)	bitmap = CReliefCanvasArray.reliefCanvasArray[(int)CReliefCanvasArray.eIndex.Volcano_Grassland].TilesArray[0,0] ;
 
 			SelectMenuItem(this.checkBoxRelief, this.contextMenuRelief, tmpMenuItem, bitmap);
 		}
@@ -1143,11 +1143,11 @@ namespace BELLERO
 			MenuItem tmpMenuItem = (MenuItem)sender;
 
 			if (tmpMenuItem.Index == 0)			bitmap = null;
-			else if (tmpMenuItem.Index == 1)	bitmap = CReliefCanvasArray.reliefCanvasArray[35].TilesArray[2,0];
-			else if (tmpMenuItem.Index == 2)	bitmap = CReliefCanvasArray.reliefCanvasArray[37].TilesArray[2,0];
-			else if (tmpMenuItem.Index == 3)	bitmap = CReliefCanvasArray.reliefCanvasArray[34].TilesArray[2,0];
-			else if (tmpMenuItem.Index == 4)	bitmap = CReliefCanvasArray.reliefCanvasArray[38].TilesArray[2,0];
-			else if (tmpMenuItem.Index == 5)	bitmap = CReliefCanvasArray.reliefCanvasArray[39].TilesArray[2,0];
+			else if (tmpMenuItem.Index == 1)	bitmap = CReliefCanvasArray.reliefCanvasArray[(int)CReliefCanvasArray.eIndex.Plain_Forest].TilesArray[2,0];
+			else if (tmpMenuItem.Index == 2)	bitmap = CReliefCanvasArray.reliefCanvasArray[(int)CReliefCanvasArray.eIndex.Tundra_PineForest].TilesArray[2,0];
+			else if (tmpMenuItem.Index == 3)	bitmap = CReliefCanvasArray.reliefCanvasArray[(int)CReliefCanvasArray.eIndex.Grassland_Jungle].TilesArray[2,0];
+			else if (tmpMenuItem.Index == 4)	bitmap = CReliefCanvasArray.reliefCanvasArray[(int)CReliefCanvasArray.eIndex.Marsh].TilesArray[2,0];
+			else if (tmpMenuItem.Index == 5)	bitmap = CReliefCanvasArray.reliefCanvasArray[(int)CReliefCanvasArray.eIndex.Swamp].TilesArray[2,0];
 
 			SelectMenuItem(this.checkBoxVegetation, this.contextMenuVegetation, tmpMenuItem, bitmap);
 		}
@@ -1158,8 +1158,8 @@ namespace BELLERO
 			MenuItem tmpMenuItem = (MenuItem)sender;
 
 			if (tmpMenuItem.Index == 0)			bitmap = null;
-			else if (tmpMenuItem.Index == 1)	bitmap = CRiverCanvasArray.riverCanvasArray[1].TilesArray[1,2];
-			else if (tmpMenuItem.Index == 2)	bitmap = CRiverCanvasArray.riverCanvasArray[2].TilesArray[1,2];
+			else if (tmpMenuItem.Index == 1)	bitmap = CRiverCanvasArray.riverCanvasArray[(int)CRiverCanvasArray.eIndex.MinorRiver].TilesArray[1,2];
+			else if (tmpMenuItem.Index == 2)	bitmap = CRiverCanvasArray.riverCanvasArray[(int)CRiverCanvasArray.eIndex.MajorRiver].TilesArray[1,2];
 
 			SelectMenuItem(this.checkBoxRiver, this.contextMenuRivers, tmpMenuItem, bitmap);
 		}
@@ -1174,8 +1174,8 @@ namespace BELLERO
 			// button finally shows, including no image at all for "Seen".
 			SelectMenuItem(this.checkBoxVisibility, this.contextMenuVisibility, tmpMenuItem, bitmap);
 			if (tmpMenuItem.Index == 0)			bitmap = null;
-			else if (tmpMenuItem.Index == 1)	bitmap = CVisibilityCanvasArray.visibilityCanvasArray[0].TilesArray[6,5];
-			else if (tmpMenuItem.Index == 2)	bitmap = CVisibilityCanvasArray.visibilityCanvasArray[1].TilesArray[0,0];
+			else if (tmpMenuItem.Index == 1)	bitmap = CVisibilityCanvasArray.visibilityCanvasArray[(int)CVisibilityCanvasArray.eIndex.SeenUnseenUnknown].TilesArray[6,5];
+			else if (tmpMenuItem.Index == 2)	bitmap = CVisibilityCanvasArray.visibilityCanvasArray[(int)CVisibilityCanvasArray.eIndex.Total].TilesArray[0,0];
 
 			if (bitmap != null)
 			{

@@ -2271,7 +2271,7 @@ namespace BELLERO.Forms
 			if (listBoxFarmingLevels.SelectedIndex != -1)
 			{
 				// Only tile [0, 0] of the grassland canvas is shown as the preview.
-				Bitmap image = CFarmingCanvasArray.farmingCanvasArray[listBoxFarmingLevels.SelectedIndex, 0].TilesArray[0,0];
+				Bitmap image = CFarmingCanvasArray.farmingCanvasArray[listBoxFarmingLevels.SelectedIndex, (int)CFarmingCanvasArray.eIndex.Grassland].TilesArray[0,0];
 				pictureBoxFarmingPreview.Image = image;
 			}
 			else
@@ -2282,7 +2282,7 @@ namespace BELLERO.Forms
 		{
 			if (listBoxFarmingLevels.SelectedIndex != -1)
 			{
-				Bitmap image = CFarmingCanvasArray.farmingCanvasArray[listBoxFarmingLevels.SelectedIndex, 2].TilesArray[0,0];
+				Bitmap image = CFarmingCanvasArray.farmingCanvasArray[listBoxFarmingLevels.SelectedIndex, (int)CFarmingCanvasArray.eIndex.Desert].TilesArray[0,0];
 				pictureBoxFarmingPreview.Image = image;
 			}
 			else
@@ -2293,7 +2293,7 @@ namespace BELLERO.Forms
 		{
 			if (listBoxFarmingLevels.SelectedIndex != -1)
 			{
-				Bitmap image = CFarmingCanvasArray.farmingCanvasArray[listBoxFarmingLevels.SelectedIndex, 1].TilesArray[0,0];
+				Bitmap image = CFarmingCanvasArray.farmingCanvasArray[listBoxFarmingLevels.SelectedIndex, (int)CFarmingCanvasArray.eIndex.Plains].TilesArray[0,0];
 				pictureBoxFarmingPreview.Image = image;
 			}
 			else

@@ -183,15 +183,14 @@ namespace BELLERO.Tile
     #region Public
     /// <summary>
     /// Fortification levels are stored 1-based per side, and the -1 turns them into sprite-sheet
-    /// indices, so level 0 becomes -1 and is skipped in Render. Side indices map as 0=SW, 1=NW,
-    /// 2=SE, 3=NE.
+    /// indices, so level 0 becomes -1 and is skipped in Render.
     /// </summary>
     public void SelectSprite(CSquare current, CSquare.eRelief NW, CSquare.eRelief NE, CSquare.eRelief SE, CSquare.eRelief SW)
     {
-      fortificationCanvas_NW = current.fortificationLevel[1] - 1;
-      fortificationCanvas_SW = current.fortificationLevel[0] - 1;
-      fortificationCanvas_SE = current.fortificationLevel[2] - 1;
-      fortificationCanvas_NE = current.fortificationLevel[3] - 1;
+      fortificationCanvas_NW = current.fortificationLevel[(int)CSquare.eBorderPosition.NorthWest] - 1;
+      fortificationCanvas_SW = current.fortificationLevel[(int)CSquare.eBorderPosition.SouthWest] - 1;
+      fortificationCanvas_SE = current.fortificationLevel[(int)CSquare.eBorderPosition.SouthEast] - 1;
+      fortificationCanvas_NE = current.fortificationLevel[(int)CSquare.eBorderPosition.NorthEast] - 1;
 
       // The relief flags are only ever set to true here, never cleared. A square with no relief
       // keeps whatever flags an earlier call left.
@@ -731,13 +730,12 @@ namespace BELLERO.Tile
                     RightBg == CSquare.eBackground.Coast || TopBg == CSquare.eBackground.Coast);
 
             // Annule les reliefs qui ont une rivière dessus
-            if (worldMap.GetSquare(pos).river[1] != CSquare.eRiver.None) NW = CSquare.eRelief.None;
+            if (worldMap.GetSquare(pos).river[(int)CSquare.eBorderPosition.NorthWest] != CSquare.eRiver.None) NW = CSquare.eRelief.None;
             // Relief on a side that carries a river is dropped so the river is not covered by
-            // relief edges. The river side indices are 1=NW, 3=NE, 0=SW, 2=SE, matching the
-            // fortification order.
-            if (worldMap.GetSquare(pos).river[3] != CSquare.eRiver.None) NE = CSquare.eRelief.None;
-            if (worldMap.GetSquare(pos).river[0] != CSquare.eRiver.None) SW = CSquare.eRelief.None;
-            if (worldMap.GetSquare(pos).river[2] != CSquare.eRiver.None) SE = CSquare.eRelief.None;
+            // relief edges.
+            if (worldMap.GetSquare(pos).river[(int)CSquare.eBorderPosition.NorthEast] != CSquare.eRiver.None) NE = CSquare.eRelief.None;
+            if (worldMap.GetSquare(pos).river[(int)CSquare.eBorderPosition.SouthWest] != CSquare.eRiver.None) SW = CSquare.eRelief.None;
+            if (worldMap.GetSquare(pos).river[(int)CSquare.eBorderPosition.SouthEast] != CSquare.eRiver.None) SE = CSquare.eRelief.None;
 
 
             #region relief
@@ -786,15 +784,15 @@ namespace BELLERO.Tile
             }
             if (SquareL != null)
             {
-              TopLeft = SquareL.river[0];
-              BottomLeft = SquareL.river[2];
+              TopLeft = SquareL.river[(int)CSquare.eBorderPosition.SouthWest];
+              BottomLeft = SquareL.river[(int)CSquare.eBorderPosition.SouthEast];
             }
             else
               TopLeft = BottomLeft = CSquare.eRiver.None;
             if (SquareR != null)
             {
-              BottomRight = SquareR.river[1];
-              TopRight = SquareR.river[3];
+              BottomRight = SquareR.river[(int)CSquare.eBorderPosition.NorthWest];
+              TopRight = SquareR.river[(int)CSquare.eBorderPosition.NorthEast];
             }
             else
               TopRight = BottomRight = CSquare.eRiver.None;

@@ -12,12 +12,12 @@ namespace BELLERO.Tile
 		ushort line = 0, column = 0;
 
 		/// <summary>
-		/// Relief canvas indices up to 31 are treated as mountain-type overlays. This depends on
-		/// the numbering of CReliefCanvasArray.eIndex.
+		/// Relief canvases up to Volcano_Tundra_Forest are treated as mountain-type overlays. This
+		/// depends on the order of CReliefCanvasArray.eIndex.
 		/// </summary>
 		public bool IsMountain()
 		{
-			return ((int)ReliefCanvas <= 31 && ReliefCanvas != CReliefCanvasArray.eIndex.None);
+			return (ReliefCanvas <= CReliefCanvasArray.eIndex.Volcano_Tundra_Forest && ReliefCanvas != CReliefCanvasArray.eIndex.None);
 		}
 
 		/// <summary>
@@ -244,10 +244,10 @@ namespace BELLERO.Tile
 			if (ReliefCanvas == CReliefCanvasArray.eIndex.None)
 				return;
 
-			// Sprites with index 12 or above are raised 20 pixels instead of 4, which depends on
-			// the eIndex numbering.
+			// Sprites from Mountains_Grassland on are raised 20 pixels instead of 4, which depends
+			// on the eIndex order.
 			int yOffset = 4;
-			if ((int)ReliefCanvas >= 12)
+			if (ReliefCanvas >= CReliefCanvasArray.eIndex.Mountains_Grassland)
 				yOffset = 20;
 
 			// Uses the same 64-pixel grid as the ground tile, but here the 32-pixel drop applies

@@ -49,18 +49,15 @@ namespace BELLERO.Tile
 				backgroundCanvasArray[iCounter] = new CBackgroundCanvas();
 			}
 
-			// Slots are filled by literal position, so these positions must follow the eIndex
-			// order; inserting an enum member without moving these lines shifts every picture by
-			// one.
-			backgroundCanvasArray[0].SetPictureFile(LandscapeGraphics.BgCoastSeaOcean);
-			backgroundCanvasArray[1].SetPictureFile(LandscapeGraphics.BgOceanOceanOcean);
-			backgroundCanvasArray[2].SetPictureFile(LandscapeGraphics.BgSeaSeaSea);
-			backgroundCanvasArray[3].SetPictureFile(LandscapeGraphics.BgDesertGrasslandCoast);
-			backgroundCanvasArray[4].SetPictureFile(LandscapeGraphics.BgDesertGrasslandPlain);
-			backgroundCanvasArray[5].SetPictureFile(LandscapeGraphics.BgDesertPlainCoast);
-			backgroundCanvasArray[6].SetPictureFile(LandscapeGraphics.BgGrasslandGrasslandCoast);
-			backgroundCanvasArray[7].SetPictureFile(LandscapeGraphics.BgPlainGrasslandCoast);
-			backgroundCanvasArray[8].SetPictureFile(LandscapeGraphics.BgTundraGrasslandCoast);
+			backgroundCanvasArray[(int)eIndex.CoastSeaOcean].SetPictureFile(LandscapeGraphics.BgCoastSeaOcean);
+			backgroundCanvasArray[(int)eIndex.OceanOceanOcean].SetPictureFile(LandscapeGraphics.BgOceanOceanOcean);
+			backgroundCanvasArray[(int)eIndex.SeaSeaSea].SetPictureFile(LandscapeGraphics.BgSeaSeaSea);
+			backgroundCanvasArray[(int)eIndex.DesertGrasslandCoast].SetPictureFile(LandscapeGraphics.BgDesertGrasslandCoast);
+			backgroundCanvasArray[(int)eIndex.DesertGrasslandPlain].SetPictureFile(LandscapeGraphics.BgDesertGrasslandPlain);
+			backgroundCanvasArray[(int)eIndex.DesertPlainCoast].SetPictureFile(LandscapeGraphics.BgDesertPlainCoast);
+			backgroundCanvasArray[(int)eIndex.GrasslandGrasslandCoast].SetPictureFile(LandscapeGraphics.BgGrasslandGrasslandCoast);
+			backgroundCanvasArray[(int)eIndex.PlainGrasslandCoast].SetPictureFile(LandscapeGraphics.BgPlainGrasslandCoast);
+			backgroundCanvasArray[(int)eIndex.TundraGrasslandCoast].SetPictureFile(LandscapeGraphics.BgTundraGrasslandCoast);
 		}
 
 		public CBackgroundCanvas this [CBackgroundCanvasArray.eIndex index]
@@ -334,21 +331,20 @@ namespace BELLERO.Tile
 		public static void SetRules()
 		{
 			int farmingArrayCount = FarmingRules.FarmingLevelArray.Count;
-			// The second dimension is fixed at 3 to match the three eIndex terrains; columns 0, 1
-			// and 2 must stay Grassland, Plains and Desert.
+			// The second dimension is fixed at 3 to match the three eIndex terrains.
 			farmingCanvasArray = new CFarmingCanvas[farmingArrayCount, 3];
 
 			for (int iCounter=0; iCounter<farmingArrayCount; iCounter++)
 			{ 
 				FarmingLevel farmingLevel = (FarmingLevel)FarmingRules.FarmingLevelArray[iCounter];
 
-				farmingCanvasArray[iCounter, 0] = new CFarmingCanvas();
-				farmingCanvasArray[iCounter, 1] = new CFarmingCanvas();
-				farmingCanvasArray[iCounter, 2] = new CFarmingCanvas();
+				farmingCanvasArray[iCounter, (int)eIndex.Grassland] = new CFarmingCanvas();
+				farmingCanvasArray[iCounter, (int)eIndex.Plains] = new CFarmingCanvas();
+				farmingCanvasArray[iCounter, (int)eIndex.Desert] = new CFarmingCanvas();
 
-				farmingCanvasArray[iCounter, 0].SetPictureFile( farmingLevel.GraphicsPathGrassland);
-				farmingCanvasArray[iCounter, 1].SetPictureFile( farmingLevel.GraphicsPathPlains);
-				farmingCanvasArray[iCounter, 2].SetPictureFile( farmingLevel.GraphicsPathDesert);
+				farmingCanvasArray[iCounter, (int)eIndex.Grassland].SetPictureFile( farmingLevel.GraphicsPathGrassland);
+				farmingCanvasArray[iCounter, (int)eIndex.Plains].SetPictureFile( farmingLevel.GraphicsPathPlains);
+				farmingCanvasArray[iCounter, (int)eIndex.Desert].SetPictureFile( farmingLevel.GraphicsPathDesert);
 			}
 		}
 
