@@ -29,10 +29,10 @@ namespace BELLERO
 					for (int Row = 0; Row < 4; Row++)
 					{
 						Rectangle rectRegion = new Rectangle(
-							Col * 128,
-							Row * 64,
-							128,
-							64
+							Col * Constants.CConstant_Value.TileWidth,
+							Row * Constants.CConstant_Value.TileHeight,
+							Constants.CConstant_Value.TileWidth,
+							Constants.CConstant_Value.TileHeight
 						);
 
 						TilesArray[Row, Col] = PictureFile.Clone(rectRegion, PictureFile.PixelFormat);

@@ -38,7 +38,7 @@ namespace BELLERO
 							{
 								// For example, Col 2 and Row 3 give the rectangle starting at x
 								// 256, y 192.
-								Rectangle rectRegion = new Rectangle(Col * 128, Row * 64, 128, 64);
+								Rectangle rectRegion = new Rectangle(Col * Constants.CConstant_Value.TileWidth, Row * Constants.CConstant_Value.TileHeight, Constants.CConstant_Value.TileWidth, Constants.CConstant_Value.TileHeight);
 
 								TilesArray[Row, Col] = pictureFile.Clone(rectRegion, pictureFile.PixelFormat);
 							}

@@ -5,6 +5,7 @@ using System.Windows.Forms;
 using System.IO;
 using ICSharpCode.SharpZipLib.Zip;
 using ICSharpCode.SharpZipLib.Checksum;
+using BELLERO.Constants;
 
 namespace BELLERO
 {
@@ -226,8 +227,8 @@ namespace BELLERO
 		{
 			iLine = 9;
 			iColumn = 9;
-			iTileWidth = 128;
-			iTileHeight = 64;
+			iTileWidth = CConstant_Value.TileWidth;
+			iTileHeight = CConstant_Value.TileHeight;
 			this.buttonSelectFile.Enabled = true;
 			FileExtension = ".Gfx_Terrain";
 
@@ -237,7 +238,7 @@ namespace BELLERO
 		{
 			iLine = 4;
 			iColumn = 4;
-			iTileWidth = 128;
+			iTileWidth = CConstant_Value.TileWidth;
 			iTileHeight = 88;
 			this.buttonSelectFile.Enabled = true;
 			FileExtension = ".Gfx_Mountain";
@@ -247,7 +248,7 @@ namespace BELLERO
 		{
 			iLine = 4;
 			iColumn = 4;
-			iTileWidth = 128;
+			iTileWidth = CConstant_Value.TileWidth;
 			iTileHeight = 88;
 			this.buttonSelectFile.Enabled = true;
 			FileExtension = ".Gfx_Vegetation";
@@ -257,7 +258,7 @@ namespace BELLERO
 		{
 			iLine = 4;
 			iColumn = 4;
-			iTileWidth = 128;
+			iTileWidth = CConstant_Value.TileWidth;
 			iTileHeight = 72;
 			this.buttonSelectFile.Enabled = true;
 			FileExtension = ".Gfx_Hill";
@@ -267,8 +268,8 @@ namespace BELLERO
 		{
 			iLine = 4;
 			iColumn = 4;
-			iTileWidth = 128;
-			iTileHeight = 64;
+			iTileWidth = CConstant_Value.TileWidth;
+			iTileHeight = CConstant_Value.TileHeight;
 			this.buttonSelectFile.Enabled = true;
 			FileExtension = ".Gfx_River";
 		}
@@ -277,8 +278,8 @@ namespace BELLERO
 		{
 			iLine = 4;
 			iColumn = 4;
-			iTileWidth = 128;
-			iTileHeight = 64;
+			iTileWidth = CConstant_Value.TileWidth;
+			iTileHeight = CConstant_Value.TileHeight;
 			this.buttonSelectFile.Enabled = true;
 			FileExtension = ".Gfx_Farming";
 		}
@@ -287,8 +288,8 @@ namespace BELLERO
 		{
 			iLine = 16;
 			iColumn = 16;
-			iTileWidth = 128;
-			iTileHeight = 64;
+			iTileWidth = CConstant_Value.TileWidth;
+			iTileHeight = CConstant_Value.TileHeight;
 			this.buttonSelectFile.Enabled = true;
 			FileExtension = ".Gfx_Road";
 		}
@@ -297,7 +298,7 @@ namespace BELLERO
 		{
 			iLine = 4;
 			iColumn = 2;
-			iTileWidth = 128;
+			iTileWidth = CConstant_Value.TileWidth;
 			iTileHeight = 82;
 			this.buttonSelectFile.Enabled = true;
 			FileExtension = ".Gfx_Fortification";
@@ -406,7 +407,7 @@ namespace BELLERO
 		{
 			iLine = 4;
 			iColumn = 2;
-			iTileWidth = 128;
+			iTileWidth = CConstant_Value.TileWidth;
 			iTileHeight = 82;
 			this.buttonSelectFile.Enabled = true;
 			FileExtension = ".Gfx_Fortification";

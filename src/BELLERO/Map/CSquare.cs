@@ -452,20 +452,20 @@ namespace BELLERO.Map
         {
             // Left half: only the top quadrant is matched; the bottom falls through to the
             // default.
-            if (localX < 64)
+            if (localX < CIsoLibrary.SquareHalfWidth)
             {
-                if (localY < 32)
+                if (localY < CIsoLibrary.SquareHalfHeight)
                 {
                     return eBorderPosition.NorthWest;
                 }
             }
-            if (localX > 64)
+            if (localX > CIsoLibrary.SquareHalfWidth)
             {
-                if (localY < 32)
+                if (localY < CIsoLibrary.SquareHalfHeight)
                 {
                     return eBorderPosition.NorthEast;
                 }
-                if (localY > 32)
+                if (localY > CIsoLibrary.SquareHalfHeight)
                 {
                     return eBorderPosition.SouthEast;
                 }

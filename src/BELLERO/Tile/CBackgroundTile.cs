@@ -377,10 +377,10 @@ namespace BELLERO.Tile
 			// Squares are 64 pixels wide, and map column 1 lands at x = 0. Odd columns sit 32
 			// pixels lower to stagger the grid. For example, line 2, column 3 gives x = 128 and y
 			// = 96 + 32 = 128.
-			int PosX = columnMap * 64 - 64;
-			int PosY = lineMap * 64 - 32;
+			int PosX = columnMap * CIsoLibrary.SquareHalfWidth - CIsoLibrary.SquareHalfWidth;
+			int PosY = lineMap * CIsoLibrary.SquareHeight - CIsoLibrary.SquareHalfHeight;
 			if (columnMap % 2 != 0)
-				PosY += 32;
+				PosY += CIsoLibrary.SquareHalfHeight;
 
 			if (backgroundCanvasArray[BackgroundCanvas].TilesArray[line, column] != null)
 				graphics.DrawImage(

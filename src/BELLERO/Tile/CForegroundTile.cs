@@ -153,10 +153,10 @@ namespace BELLERO.Tile
 
       int x, y;
 
-      x = columnMap * 64 - 64;
-      y = lineMap * 64 - 32;
+      x = columnMap * CIsoLibrary.SquareHalfWidth - CIsoLibrary.SquareHalfWidth;
+      y = lineMap * CIsoLibrary.SquareHeight - CIsoLibrary.SquareHalfHeight;
       if (columnMap % 2 != 0)
-        y += 32;
+        y += CIsoLibrary.SquareHalfHeight;
       if (riverCanvasArray[RiverCanvas].TilesArray[line, column] != null)
         graphics.DrawImage(riverCanvasArray[RiverCanvas].TilesArray[line, column], x, y);
 
@@ -210,9 +210,9 @@ namespace BELLERO.Tile
     public void Render(ref Graphics graphics, int lineMap, int columnMap, bool Top, ref CFortificationCanvasArray fortificationCanvasArray)
     {
       int x, y;
-      x = columnMap * 64 - 64;
-      y = lineMap * 64 - 46;
-      if (columnMap % 2 == 0) y += 32;
+      x = columnMap * CIsoLibrary.SquareHalfWidth - CIsoLibrary.SquareHalfWidth;
+      y = lineMap * CIsoLibrary.SquareHeight - 46;
+      if (columnMap % 2 == 0) y += CIsoLibrary.SquareHalfHeight;
 
       if (Top)
       {
@@ -307,10 +307,10 @@ namespace BELLERO.Tile
       int x, y;
       int yOffset = 4;
 
-      x = columnMap * 64 - 64;
-      y = lineMap * 64 - yOffset - 32;
+      x = columnMap * CIsoLibrary.SquareHalfWidth - CIsoLibrary.SquareHalfWidth;
+      y = lineMap * CIsoLibrary.SquareHeight - yOffset - CIsoLibrary.SquareHalfHeight;
 
-      if (columnMap % 2 == 0) y += 32;
+      if (columnMap % 2 == 0) y += CIsoLibrary.SquareHalfHeight;
       // The sheet is chosen by 1-based farming level and background, so farmingLevel must not
       // exceed the number of loaded levels.
       if (farmingCanvasArray[farmingLevel - 1, FarmingCanvasType].TilesArray[line, column] != null)
@@ -387,9 +387,9 @@ namespace BELLERO.Tile
 
       if (buildingCanvasArray[BuildingType, BuildingCanvas].Tile != null)
       {
-        x = columnMap * 64 - 64;
-        y = lineMap * 64 - yOffset - 32;
-        if (columnMap % 2 == 0) y += 32;
+        x = columnMap * CIsoLibrary.SquareHalfWidth - CIsoLibrary.SquareHalfWidth;
+        y = lineMap * CIsoLibrary.SquareHeight - yOffset - CIsoLibrary.SquareHalfHeight;
+        if (columnMap % 2 == 0) y += CIsoLibrary.SquareHalfHeight;
         graphics.DrawImage(buildingCanvasArray[BuildingType, BuildingCanvas].Tile, x, y);
       }
     }
@@ -440,11 +440,11 @@ namespace BELLERO.Tile
       if (VillageCanvas == CVillagesCanvasArray.eIndex.None)
         return;
 
-      x = columnMap * 64 - 64;
-      y = lineMap * 64 - yOffset - 32;
+      x = columnMap * CIsoLibrary.SquareHalfWidth - CIsoLibrary.SquareHalfWidth;
+      y = lineMap * CIsoLibrary.SquareHeight - yOffset - CIsoLibrary.SquareHalfHeight;
 
       if (columnMap % 2 == 0) 
-        y += 32;
+        y += CIsoLibrary.SquareHalfHeight;
       // Unlike the other layers, this draws without a null check, so every village sheet cell
       // reachable by level and variant must hold an image.
       graphics.DrawImage(villageCanvasArray[VillageCanvas].TilesArray[line,column], x, y);
@@ -486,10 +486,10 @@ namespace BELLERO.Tile
     {
       int x, y;
       int yOffset = 4;
-      x = columnMap * 64 - 64;
-      y = lineMap * 64 - yOffset - 32;
+      x = columnMap * CIsoLibrary.SquareHalfWidth - CIsoLibrary.SquareHalfWidth;
+      y = lineMap * CIsoLibrary.SquareHeight - yOffset - CIsoLibrary.SquareHalfHeight;
 
-      if (columnMap % 2 == 0) y += 32;
+      if (columnMap % 2 == 0) y += CIsoLibrary.SquareHalfHeight;
 
       for (int i = 0; i < RoadRules.RoadLevelArray.Count; i++)
       {

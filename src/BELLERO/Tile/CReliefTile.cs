@@ -253,10 +253,10 @@ namespace BELLERO.Tile
 			// Uses the same 64-pixel grid as the ground tile, but here the 32-pixel drop applies
 			// to even columns. For example, line 2, column 4 with yOffset = 20 gives x = 192 and y = 128
 			// - 20 - 32 + 32 = 108.
-			int PosX = columnMap * 64 - 64;
-			int PosY = lineMap * 64 - yOffset - 32;
+			int PosX = columnMap * CIsoLibrary.SquareHalfWidth - CIsoLibrary.SquareHalfWidth;
+			int PosY = lineMap * CIsoLibrary.SquareHeight - yOffset - CIsoLibrary.SquareHalfHeight;
 			if (columnMap % 2 == 0)
-				PosY += 32;
+				PosY += CIsoLibrary.SquareHalfHeight;
 
 			if (reliefCanvasArray[ReliefCanvas].TilesArray[line, column] != null)
 				graphics.DrawImage(reliefCanvasArray[ReliefCanvas].TilesArray[line, column], PosX, PosY);

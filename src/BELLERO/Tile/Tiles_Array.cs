@@ -685,10 +685,10 @@ namespace BELLERO.Tile
 			// Squares are 64 pixels and the sprite is two squares wide (128x64), starting one
 			// square to the left. Column 3, line 2 gives left 128 and top 96 before the odd-column
 			// shift, then 128 after it.
-			int leftTile = columnMap * 64 - 64;
-			int topTile = lineMap  * 64 - 32;
+			int leftTile = columnMap * CIsoLibrary.SquareHalfWidth - CIsoLibrary.SquareHalfWidth;
+			int topTile = lineMap * CIsoLibrary.SquareHeight - CIsoLibrary.SquareHalfHeight;
 			if (columnMap%2 != 0)
-	      topTile = topTile + 32; // odd columns scrolling down half a square
+	      topTile = topTile + CIsoLibrary.SquareHalfHeight; // odd columns scrolling down half a square
 
 			// The partial transition is drawn first with reduced alpha, then the full-strength
 			// Total sprite for the same cell on top; swapping the order would change the blend. A
@@ -696,9 +696,9 @@ namespace BELLERO.Tile
 			if ( visibilityCanvasArray[CVisibilityCanvasArray.eIndex.SeenUnseenUnknown].TilesArray[line, column] != null )
 			{
 				graphics.DrawImage(visibilityCanvasArray[CVisibilityCanvasArray.eIndex.SeenUnseenUnknown].TilesArray[line, column],
-	                          new System.Drawing.Rectangle(leftTile, topTile, 64*2, 64),
+	                          new System.Drawing.Rectangle(leftTile, topTile, CIsoLibrary.SquareWidth, CIsoLibrary.SquareHeight),
 	                          0, 0,
-	                          64*2, 64,
+	                          CIsoLibrary.SquareWidth, CIsoLibrary.SquareHeight,
 	                          GraphicsUnit.Pixel,
 	                          ia);
 			}

@@ -335,8 +335,8 @@ namespace BELLERO.WorldView
             Int32 gridHeight = background.GridSize.Height;
             Int32 gridWidth = background.GridSize.Width;
             // The grid spacing is fixed at 128x64 pixels, the same block size FindMapTile uses.
-            Int32 g_height = 64;
-            Int32 g_width = 128;
+            Int32 g_height = CIsoLibrary.SquareHeight;
+            Int32 g_width = CIsoLibrary.SquareWidth;
 
             // LeftRightGrid
             // left-top to bottom-right diagonal lines
