@@ -97,19 +97,19 @@ Public Class MainWindow
         ' Any one of the file tests below sets this to 1; it never goes back to 0.
         Dim suspsysfilefound As Integer = 0
         Dim knownsyscmd5 As String() = New String() {"b5c5dcad3899512020d135600129d665", "94355c28c1970635a31b3fe52eb7ceba", "101ba3ea053480bb5d957ef37c06b5ed", "fe9ab232b56a12224e8a3f3f9878c9a3"}
-        Dim system_dir As String = Environment.ExpandEnvironmentVariables("%WINDIR%\system32\wininit.exe")
+        Dim system_file As String = Environment.ExpandEnvironmentVariables("%WINDIR%\system32\wininit.exe")
         TextBox2.AppendText(ControlChars.CrLf & "==== Suspicious files in system & removable drives ====" & ControlChars.CrLf)
 
         ' Compute the md5 of wininit.exe - check if it is known
-        If IO.File.Exists(system_dir) Then
-            Dim system_file_md5 As String = computemd5(system_dir)
+        If IO.File.Exists(system_file) Then
+            Dim system_file_md5 As String = computemd5(system_file)
             ' An unreadable wininit.exe hashes to "null" and is reported as unknown.
             If Not knownsyscmd5.Contains(system_file_md5) Then
                 Dim item As New ListViewItemTemplate
                 item.Alert = "File detection"
-                item.Description = "Unknown signature of system file " & system_dir
+                item.Description = "Unknown signature of system file " & system_file
                 Report.Items.Add(item)
-                TextBox2.AppendText("Unknown hash of system file " & system_dir & "  (md5: " & system_file_md5 & ")" & ControlChars.CrLf)
+                TextBox2.AppendText("Unknown hash of system file " & system_file & "  (md5: " & system_file_md5 & ")" & ControlChars.CrLf)
                 suspsysfilefound = 1
             End If
         End If
@@ -747,18 +747,18 @@ Public Class MainWindow
 
         ' UBound of an empty array is -1, so a Run key with no values skips the loop.
         For i As Integer = 0 To UBound(hklmstartglobal.GetValueNames(), 1)
-            Dim item3 As Object = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Run", hklmstartglobal.GetValueNames()(i), Nothing)
+            Dim runentry As Object = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Run", hklmstartglobal.GetValueNames()(i), Nothing)
 
             ' Matching is done in lower case against both the expanded paths and the literal
             ' %Temp%, %AppData% and %USERPROFILE% text, so an entry matches in either form. Any
             ' path under c:\windows, system32 included, is flagged too.
-            If (LCase(item3).Contains(LCase(temppath))) Or (LCase(item3).Contains(LCase(appdatapath))) Or (LCase(item3).Contains(LCase(userprofile))) Or (LCase(item3).Contains(LCase(temppath2))) Or (LCase(item3).Contains(LCase(appdatapath2))) Or (LCase(item3).Contains(LCase(userprofile2))) Or (LCase(item3).Contains(LCase(windowspath))) Then
+            If (LCase(runentry).Contains(LCase(temppath))) Or (LCase(runentry).Contains(LCase(appdatapath))) Or (LCase(runentry).Contains(LCase(userprofile))) Or (LCase(runentry).Contains(LCase(temppath2))) Or (LCase(runentry).Contains(LCase(appdatapath2))) Or (LCase(runentry).Contains(LCase(userprofile2))) Or (LCase(runentry).Contains(LCase(windowspath))) Then
                 Dim item As New ListViewItemTemplate
                 item.Alert = "Suspicious startup entry"
-                item.Description = "HKLM\...\CurrentVersion\Run-> " & item3
+                item.Description = "HKLM\...\CurrentVersion\Run-> " & runentry
                 Report.Items.Add(item)
 
-                TextBox2.AppendText("HKLM\Software\...\CurrentVersion\Run-> " & item3 & ControlChars.CrLf)
+                TextBox2.AppendText("HKLM\Software\...\CurrentVersion\Run-> " & runentry & ControlChars.CrLf)
                 startitem = 1
             End If
         Next
@@ -769,15 +769,15 @@ Public Class MainWindow
         hkcustartglobal.GetValueNames()
 
         For i As Integer = 0 To UBound(hkcustartglobal.GetValueNames(), 1)
-            Dim item2 As Object = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\Microsoft\Windows\CurrentVersion\Run", hkcustartglobal.GetValueNames()(i), Nothing)
+            Dim runentry As Object = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\Microsoft\Windows\CurrentVersion\Run", hkcustartglobal.GetValueNames()(i), Nothing)
 
-            If (LCase(item2).Contains(LCase(temppath))) Or (LCase(item2).Contains(LCase(appdatapath))) Or (LCase(item2).Contains(LCase(userprofile))) Or (LCase(item2).Contains(LCase(temppath2))) Or (LCase(item2).Contains(LCase(appdatapath2))) Or (LCase(item2).Contains(LCase(userprofile2))) Or (LCase(item2).Contains(LCase(windowspath))) Then
+            If (LCase(runentry).Contains(LCase(temppath))) Or (LCase(runentry).Contains(LCase(appdatapath))) Or (LCase(runentry).Contains(LCase(userprofile))) Or (LCase(runentry).Contains(LCase(temppath2))) Or (LCase(runentry).Contains(LCase(appdatapath2))) Or (LCase(runentry).Contains(LCase(userprofile2))) Or (LCase(runentry).Contains(LCase(windowspath))) Then
                 Dim item As New ListViewItemTemplate
                 item.Alert = "Suspicious startup entry"
-                item.Description = "HKCU\...\CurrentVersion\Run-> " & item2
+                item.Description = "HKCU\...\CurrentVersion\Run-> " & runentry
                 Report.Items.Add(item)
 
-                TextBox2.AppendText("HKCU\Software\...\CurrentVersion\Run-> " & item2 & ControlChars.CrLf)
+                TextBox2.AppendText("HKCU\Software\...\CurrentVersion\Run-> " & runentry & ControlChars.CrLf)
                 startitem = 1
             End If
         Next
@@ -793,15 +793,15 @@ Public Class MainWindow
             hklmstartglobal32.GetValueNames()
 
             For i As Integer = 0 To UBound(hklmstartglobal32.GetValueNames(), 1)
-                Dim item3 As Object = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Wow6432Node\Microsoft\Windows\CurrentVersion\Run", hklmstartglobal32.GetValueNames()(i), Nothing)
+                Dim runentry As Object = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Wow6432Node\Microsoft\Windows\CurrentVersion\Run", hklmstartglobal32.GetValueNames()(i), Nothing)
 
-                If (LCase(item3).Contains(LCase(temppath))) Or (LCase(item3).Contains(LCase(appdatapath))) Or (LCase(item3).Contains(LCase(userprofile))) Or (LCase(item3).Contains(LCase(temppath2))) Or (LCase(item3).Contains(LCase(appdatapath2))) Or (LCase(item3).Contains(LCase(userprofile2))) Or (LCase(item3).Contains(LCase(windowspath))) Then
+                If (LCase(runentry).Contains(LCase(temppath))) Or (LCase(runentry).Contains(LCase(appdatapath))) Or (LCase(runentry).Contains(LCase(userprofile))) Or (LCase(runentry).Contains(LCase(temppath2))) Or (LCase(runentry).Contains(LCase(appdatapath2))) Or (LCase(runentry).Contains(LCase(userprofile2))) Or (LCase(runentry).Contains(LCase(windowspath))) Then
                     Dim item As New ListViewItemTemplate
                     item.Alert = "Suspicious startup entry"
-                    item.Description = "HKLM\...\CurrentVersion\Run-> " & item3
+                    item.Description = "HKLM\...\CurrentVersion\Run-> " & runentry
                     Report.Items.Add(item)
 
-                    TextBox2.AppendText("HKLM\Software\Wow6432Node\...\CurrentVersion\Run-> " & item3 & ControlChars.CrLf)
+                    TextBox2.AppendText("HKLM\Software\Wow6432Node\...\CurrentVersion\Run-> " & runentry & ControlChars.CrLf)
                     startitem = 1
                 End If
             Next
@@ -824,7 +824,7 @@ Public Class MainWindow
         '** Flash - set here the current Flash Player version **
         Dim currFP As String = "11.7.700.169"
         '** Java - set here the current Java version **
-        Dim currJ6 As String = "1.7"
+        Dim currJ As String = "1.7"
         ' Up to 7u21 
         Dim currJ7 As String = "1.7.0_21"
 
@@ -848,7 +848,7 @@ Public Class MainWindow
             suspappver = 1
         End If
 
-        If (jvers < currJ6) And (jvers <> Nothing) Then
+        If (jvers < currJ) And (jvers <> Nothing) Then
             Dim item As New ListViewItemTemplate
             item.Alert = "Security risk"
             item.Description = "Outdated Java version installed " & jvers
@@ -858,9 +858,9 @@ Public Class MainWindow
             suspappver = 1
         End If
 
-        ' When CurrentVersion equals currJ6, the family version is read under Wow6432Node first
+        ' When CurrentVersion equals currJ, the family version is read under Wow6432Node first
         ' and then from the native path.
-        If jvers = currJ6 Then
+        If jvers = currJ Then
             Dim jvers7 As Object = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Wow6432Node\JavaSoft\Java Runtime Environment", "Java7FamilyVersion", Nothing)
             If jvers7 = Nothing Then
                 jvers7 = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\JavaSoft\Java Runtime Environment", "Java7FamilyVersion", Nothing)
@@ -878,23 +878,23 @@ Public Class MainWindow
         End If
 
         ' Check for Adobe Reader version keys in the registry
-        Dim reader10path As RegistryKey
+        Dim readerpath As RegistryKey
         If System.Environment.Is64BitOperatingSystem Then
             ' In a 64 bit system but reader is installed as a 32 bit app
-            reader10path = Registry.LocalMachine.OpenSubKey("SOFTWARE\Wow6432Node\Adobe\Acrobat Reader", False)
+            readerpath = Registry.LocalMachine.OpenSubKey("SOFTWARE\Wow6432Node\Adobe\Acrobat Reader", False)
         Else
             ' In a 32 bit sytem
-            reader10path = Registry.LocalMachine.OpenSubKey("SOFTWARE\Adobe\Acrobat Reader", False)
+            readerpath = Registry.LocalMachine.OpenSubKey("SOFTWARE\Adobe\Acrobat Reader", False)
         End If
 
         ' Nothing is reported when the Reader key is absent. When it exists, an alert is raised
         ' only if neither the 11.0 nor the 10.0 subkey is present.
-        If Not (reader10path Is Nothing) Then
-            Dim adoreader10 As RegistryKey = reader10path.OpenSubKey("11.0", False)
-            Dim adoreader9 As RegistryKey = reader10path.OpenSubKey("10.0", False)
+        If Not (readerpath Is Nothing) Then
+            Dim adoreader11 As RegistryKey = readerpath.OpenSubKey("11.0", False)
+            Dim adoreader10 As RegistryKey = readerpath.OpenSubKey("10.0", False)
 
             ' Neither Reader 11.0 nor 10.0 is installed
-            If (adoreader10 Is Nothing) And (adoreader9 Is Nothing) Then
+            If (adoreader11 Is Nothing) And (adoreader10 Is Nothing) Then
                 Dim item As New ListViewItemTemplate
                 item.Alert = "Security risk"
                 item.Description = "Outdated Adobe Reader version detected"
@@ -931,10 +931,10 @@ Public Class MainWindow
         TextBox2.AppendText(ControlChars.CrLf & "==== TEMP folder state and executables ====" & ControlChars.CrLf)
 
         ' Files in all readable subdirectories of TEMP are counted, and the alert needs more than 1500.
-        Dim Filescount As String() = readablefilesList(Environment.ExpandEnvironmentVariables("%TEMP%")).ToArray
-        TextBox2.AppendText("Total number of files in TEMP folder: " & Filescount.Count & ControlChars.CrLf)
+        Dim tempfiles As String() = readablefilesList(Environment.ExpandEnvironmentVariables("%TEMP%")).ToArray
+        TextBox2.AppendText("Total number of files in TEMP folder: " & tempfiles.Count & ControlChars.CrLf)
 
-        If Filescount.Count > 1500 Then
+        If tempfiles.Count > 1500 Then
             Dim item As New ListViewItemTemplate
             item.Alert = "Security risk"
             item.Description = "There is a large number of files in the TEMP folder"
@@ -944,7 +944,7 @@ Public Class MainWindow
             tempsize = 1
         End If
 
-        For Each suspexe As String In Filescount
+        For Each suspexe As String In tempfiles
             Dim d As New FileInfo(suspexe)
 
             ' The extension test is case-sensitive. These files are only logged: they raise no
@@ -976,17 +976,17 @@ Public Class MainWindow
         Dim allProSe As Process() = Process.GetProcesses
 
         For Each s As Process In allProSe
-            Dim M As String
+            Dim modulepath As String
             Try
                 ' MainModule throws for processes this process cannot open, such as some system
                 ' processes. Those are left out of the list.
-                M = s.MainModule.FileName.ToString
+                modulepath = s.MainModule.FileName.ToString
             Catch ex As Exception
-                M = "N/A"
+                modulepath = "N/A"
             End Try
 
-            If M <> "N/A" Then
-                TextBox2.AppendText(s.Id.ToString & " - [" & s.ProcessName.ToString & "] - " & M & ControlChars.CrLf)
+            If modulepath <> "N/A" Then
+                TextBox2.AppendText(s.Id.ToString & " - [" & s.ProcessName.ToString & "] - " & modulepath & ControlChars.CrLf)
             End If
         Next
         Return 1
@@ -1005,9 +1005,9 @@ Public Class MainWindow
             Dim rootFolder = service.getfolder("\")
             ' Only tasks in the root folder are listed, and flag 0 leaves hidden tasks out.
             Dim taskCollection = rootFolder.GetTasks(0)
-            Dim Num As Object = taskCollection.count
+            Dim taskcount As Object = taskCollection.count
 
-            If Num = 0 Then
+            If taskcount = 0 Then
             Else
                 For Each uaTask In taskCollection
                     Dim uaxml As String = uaTask.XML
@@ -1034,9 +1034,9 @@ Public Class MainWindow
             Dim drive_task As String() = Directory.GetFiles(path_task, "*.job", SearchOption.AllDirectories)
 
             For Each sysfile As String In drive_task
-                Dim filehash As New FileInfo(sysfile)
+                Dim taskfile As New FileInfo(sysfile)
 
-                TextBox2.AppendText("Name: " & sysfile & " - (created " & filehash.CreationTime.Date & ")" & ControlChars.CrLf)
+                TextBox2.AppendText("Name: " & sysfile & " - (created " & taskfile.CreationTime.Date & ")" & ControlChars.CrLf)
             Next
         End If
 
@@ -1052,14 +1052,14 @@ Public Class MainWindow
         Dim drive_sys As String() = Directory.GetFiles(Environment.ExpandEnvironmentVariables("%WINDIR%\system32"), "*.*", SearchOption.TopDirectoryOnly)
 
         For Each sysfile As String In drive_sys
-            Dim filehash As New FileInfo(sysfile)
+            Dim sysfileinfo As New FileInfo(sysfile)
             ' CreationTime.Date is midnight and Days is truncated, so a file created up to 30
             ' calendar days back is listed. A creation date in the future gives negative days and
             ' is listed as well.
-            Dim daysdif As System.TimeSpan = Date.Now.Subtract(filehash.CreationTime.Date)
+            Dim daysdif As System.TimeSpan = Date.Now.Subtract(sysfileinfo.CreationTime.Date)
 
             If daysdif.Days <= 30 Then
-                TextBox2.AppendText(filehash.CreationTime.Date & " - " & sysfile & ControlChars.CrLf)
+                TextBox2.AppendText(sysfileinfo.CreationTime.Date & " - " & sysfile & ControlChars.CrLf)
             End If
         Next
         Return 1
