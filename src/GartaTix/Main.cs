@@ -888,7 +888,7 @@ namespace GartaTix
                 //draw ship hud
                 playerShip.DrawHud(camera, batch, font, map, map.spaceStation, player, system);
                 playerShip.DrawGrid(camera, map, new Vector3(24, 0, -24), batch, map.spaceStation);
-                map.DrawOverlay(batch, font, camera, base.GraphicsDevice);
+                map.DrawOverlay(batch, font, camera, GraphicsDevice);
 
                 //draw scene
                 if (!scene.end)
@@ -1049,8 +1049,8 @@ namespace GartaTix
             if (!IsMissionMap(map.name))
             {
                 //get number of enemies to create
-                int numMaps = map.rand.Next(4);
-                if (numMaps == 0)
+                int spawnRoll = map.rand.Next(4);
+                if (spawnRoll == 0)
                 {
                     foreach (EnemyShip ship in map.holdingShips)
                     {
@@ -1092,7 +1092,7 @@ namespace GartaTix
                 {
                     for (int e = 0; e < missions[curMissionSlot].enemies.Length; e++)
                     {
-                        for (int j = 0; j < System.Int32.Parse(missions[curMissionSlot].numEnemies[e], CultureInfo.InvariantCulture); j++)
+                        for (int j = 0; j < int.Parse(missions[curMissionSlot].numEnemies[e], CultureInfo.InvariantCulture); j++)
                         {
                             //load up ships on map
                             map.ships.Add(new EnemyShip(missions[curMissionSlot].enemies[e]));
@@ -1109,7 +1109,7 @@ namespace GartaTix
                 {
                     for (int e = 0; e < missions[curMissionSlot].allies.Length; e++)
                     {
-                        for (int j = 0; j < System.Int32.Parse(missions[curMissionSlot].numAllies[e], CultureInfo.InvariantCulture); j++)
+                        for (int j = 0; j < int.Parse(missions[curMissionSlot].numAllies[e], CultureInfo.InvariantCulture); j++)
                         {
                             //load up ships on map
                             map.allyShips.Add(new FriendlyShip(missions[curMissionSlot].allies[e]));
@@ -1128,7 +1128,7 @@ namespace GartaTix
                 {
                     for (int e = 0; e < missions[curMissionSlot].bosses.Length; e++)
                     {
-                        for (int j = 0; j < System.Int32.Parse(missions[curMissionSlot].numBosses[e], CultureInfo.InvariantCulture); j++)
+                        for (int j = 0; j < int.Parse(missions[curMissionSlot].numBosses[e], CultureInfo.InvariantCulture); j++)
                         {
                             //load up ships on map
                             map.ships.Add(new EnemyShip(missions[curMissionSlot].bosses[e]));
@@ -1144,7 +1144,7 @@ namespace GartaTix
                 {
                     for (int e = 0; e < missions[curMissionSlot].allyBosses.Length; e++)
                     {
-                        for (int j = 0; j < System.Int32.Parse(missions[curMissionSlot].numAllyBosses[e], CultureInfo.InvariantCulture); j++)
+                        for (int j = 0; j < int.Parse(missions[curMissionSlot].numAllyBosses[e], CultureInfo.InvariantCulture); j++)
                         {
                             //load up ships on map
                             map.allyShips.Add(new FriendlyShip(missions[curMissionSlot].allyBosses[e]));
@@ -1163,16 +1163,16 @@ namespace GartaTix
             {
                 //restore player ship hp; upgrade status by %
                 playerShip.RestoreStats(playerShip.name);
-                // Launch type 0 restores base stats and then scales the maxima, but the shown code
+                // Launch type 0 restores base stats and then scales the maxima, but this branch
                 // does not refill armor, shields or ammo the way the other launch types do.
                 // RestoreStats runs first so the scaling starts again from base values and never
                 // compounds across launches. Example: percentChange 0.1 at level 5 gives a factor
                 // of 1.5, so maxArmor 200 becomes 300.
                 playerShip.maxArmor = (int)(playerShip.maxArmor * (1 + (playerShip.percentChange * playerShip.level)));
                 playerShip.maxShields = (int)(playerShip.maxShields * (1 + (playerShip.percentChange * playerShip.level)));
-                playerShip.turnSpeed *= (float)(1 + (playerShip.percentChange * playerShip.level));
-                playerShip.accel *= (float)(1 + (playerShip.percentChange * playerShip.level));
-                playerShip.maxSpeed *= (float)(1 + (playerShip.percentChange * playerShip.level));
+                playerShip.turnSpeed *= 1 + (playerShip.percentChange * playerShip.level);
+                playerShip.accel *= 1 + (playerShip.percentChange * playerShip.level);
+                playerShip.maxSpeed *= 1 + (playerShip.percentChange * playerShip.level);
                 foreach (Weapon weapon in playerShip.weapons)
                 {
                     weapon.maxAmmo = (int)(weapon.maxAmmo * (1 + (playerShip.percentChange * playerShip.level)));
@@ -1189,9 +1189,9 @@ namespace GartaTix
                 playerShip.armor = playerShip.maxArmor;
                 playerShip.maxShields = (int)(playerShip.maxShields * (1 + (playerShip.percentChange * playerShip.level)));
                 playerShip.shields = playerShip.maxShields;
-                playerShip.turnSpeed *= (float)(1 + (playerShip.percentChange * playerShip.level));
-                playerShip.accel *= (float)(1 + (playerShip.percentChange * playerShip.level));
-                playerShip.maxSpeed *= (float)(1 + (playerShip.percentChange * playerShip.level));
+                playerShip.turnSpeed *= 1 + (playerShip.percentChange * playerShip.level);
+                playerShip.accel *= 1 + (playerShip.percentChange * playerShip.level);
+                playerShip.maxSpeed *= 1 + (playerShip.percentChange * playerShip.level);
                 foreach (Weapon weapon in playerShip.weapons)
                 {
                     weapon.maxAmmo = (int)(weapon.maxAmmo * (1 + (playerShip.percentChange * playerShip.level)));
@@ -1289,9 +1289,9 @@ namespace GartaTix
                 //assign reward boosts
                 enemy.xp += (int)(enemy.xp * (.25f * enemy.level));
                 enemy.reward += (int)(enemy.reward * (.25f * enemy.level));
-                enemy.turnSpeed *= (float)(1 + (enemy.percentChange * enemy.level));
-                enemy.accel *= (float)(1 + (enemy.percentChange * enemy.level));
-                enemy.maxSpeed *= (float)(1 + (enemy.percentChange * enemy.level));
+                enemy.turnSpeed *= 1 + (enemy.percentChange * enemy.level);
+                enemy.accel *= 1 + (enemy.percentChange * enemy.level);
+                enemy.maxSpeed *= 1 + (enemy.percentChange * enemy.level);
             }
 
             //load friendly ship stuff
@@ -1323,9 +1323,9 @@ namespace GartaTix
                 friendly.maxShields = (int)(friendly.maxShields * (1 + (friendly.percentChange * friendly.level)));
                 if (friendly.isBoss == true) { friendly.maxShields *= 2; }
                 friendly.shields = friendly.maxShields;
-                friendly.turnSpeed *= (float)(1 + (friendly.percentChange * friendly.level));
-                friendly.accel *= (float)(1 + (friendly.percentChange * friendly.level));
-                friendly.maxSpeed *= (float)(1 + (friendly.percentChange * friendly.level));
+                friendly.turnSpeed *= 1 + (friendly.percentChange * friendly.level);
+                friendly.accel *= 1 + (friendly.percentChange * friendly.level);
+                friendly.maxSpeed *= 1 + (friendly.percentChange * friendly.level);
             }
 
             //load space station stuff
@@ -1384,9 +1384,9 @@ namespace GartaTix
                 ship.armor = ship.maxArmor;
                 ship.maxShields = (int)(ship.maxShields * (1 + (ship.percentChange * ship.level)));
                 ship.shields = ship.maxShields;
-                ship.turnSpeed *= (float)(1 + (ship.percentChange * ship.level));
-                ship.accel *= (float)(1 + (ship.percentChange * ship.level));
-                ship.maxSpeed *= (float)(1 + (ship.percentChange * ship.level));
+                ship.turnSpeed *= 1 + (ship.percentChange * ship.level);
+                ship.accel *= 1 + (ship.percentChange * ship.level);
+                ship.maxSpeed *= 1 + (ship.percentChange * ship.level);
                 foreach (Weapon weapon in ship.weapons)
                 {
                     weapon.maxAmmo = (int)(weapon.maxAmmo * (1 + (ship.percentChange * ship.level)));
@@ -1417,9 +1417,9 @@ namespace GartaTix
                 ship.armor = ship.maxArmor;
                 ship.maxShields = (int)(ship.maxShields * (1 + (ship.percentChange * ship.level)));
                 ship.shields = ship.maxShields;
-                ship.turnSpeed *= (float)(1 + (ship.percentChange * ship.level));
-                ship.accel *= (float)(1 + (ship.percentChange * ship.level));
-                ship.maxSpeed *= (float)(1 + (ship.percentChange * ship.level));
+                ship.turnSpeed *= 1 + (ship.percentChange * ship.level);
+                ship.accel *= 1 + (ship.percentChange * ship.level);
+                ship.maxSpeed *= 1 + (ship.percentChange * ship.level);
                 foreach (Weapon weapon in ship.weapons)
                 {
                     weapon.maxAmmo = (int)(weapon.maxAmmo * (1 + (ship.percentChange * ship.level)));

@@ -306,7 +306,7 @@ namespace GartaTix
                     thrusts.Add(new Particle(200, 2, 0.0f, rotation));
                     thrusts[thrusts.Count - 1].pos = pos;
                     thrusts[thrusts.Count - 1].pos.Y += (float)map.rand.NextDouble();
-                    thrusts[thrusts.Count - 1].speed = Vector3.Transform(new Vector3((float)map.rand.NextDouble() * 1 - .5f, 0.0f,-2 ), Matrix.CreateFromQuaternion(rotation));
+                    thrusts[thrusts.Count - 1].speed = Vector3.Transform(new Vector3((float)map.rand.NextDouble() - .5f, 0.0f,-2 ), Matrix.CreateFromQuaternion(rotation));
 
                     thrustTimer = 30;
                 }
@@ -388,7 +388,7 @@ namespace GartaTix
             if (shieldTimer == 0)
                 isCollided = false;
 
-            float distance = radarRange;
+            float closest = radarRange;
 
             foreach (EnemyShip e in map.ships)
             {
@@ -396,11 +396,11 @@ namespace GartaTix
                 // Uses the sum of absolute axis gaps rather than true distance, which is cheaper.
                 // Starting from radarRange means only enemies inside that sum ever become the
                 // selected weapon's target. The last nearer enemy found wins.
-                float distance2 = Math.Abs(temp.X) + Math.Abs(temp.Y) + Math.Abs(temp.Z);
+                float enemyDistance = Math.Abs(temp.X) + Math.Abs(temp.Y) + Math.Abs(temp.Z);
 
-                if (distance2 < distance)
+                if (enemyDistance < closest)
                 {
-                    distance = distance2;
+                    closest = enemyDistance;
                     weapons[selectedWeapon].target = e;
                 }
 
@@ -573,10 +573,10 @@ namespace GartaTix
                     // Bounces both bodies apart at the ship's speed minus the other's scale. The
                     // floor is 0.25, so overlapping bodies always separate. For example,
                     // currentSpeed 3 against scale 1 gives 2.
-                    float speed1 = currentSpeed - e.scale;
-                    if (speed1 <= 0) speed1 = .25f;
-                    speed = Vector3.Transform(Vector3.Backward * speed1, Matrix.CreateFromQuaternion(PointToTarget(pos, e.pos, Vector3.Forward)));
-                    e.speed = Vector3.Transform(Vector3.Backward * speed1, Matrix.CreateFromQuaternion(PointToTarget(e.pos, pos, Vector3.Forward)));
+                    float bounceSpeed = currentSpeed - e.scale;
+                    if (bounceSpeed <= 0) bounceSpeed = .25f;
+                    speed = Vector3.Transform(Vector3.Backward * bounceSpeed, Matrix.CreateFromQuaternion(PointToTarget(pos, e.pos, Vector3.Forward)));
+                    e.speed = Vector3.Transform(Vector3.Backward * bounceSpeed, Matrix.CreateFromQuaternion(PointToTarget(e.pos, pos, Vector3.Forward)));
                 }
             }
 
@@ -625,10 +625,10 @@ namespace GartaTix
                 //physics
                 if (this.collision.Intersects(f.collision))
                 {
-                    float speed1 = currentSpeed - f.scale;
-                    if (speed1 <= 0) speed1 = .25f;
-                    speed = Vector3.Transform(Vector3.Backward * speed1, Matrix.CreateFromQuaternion(PointToTarget(pos, f.pos, Vector3.Forward)));
-                    f.speed = Vector3.Transform(Vector3.Backward * speed1, Matrix.CreateFromQuaternion(PointToTarget(f.pos, pos, Vector3.Forward)));
+                    float bounceSpeed = currentSpeed - f.scale;
+                    if (bounceSpeed <= 0) bounceSpeed = .25f;
+                    speed = Vector3.Transform(Vector3.Backward * bounceSpeed, Matrix.CreateFromQuaternion(PointToTarget(pos, f.pos, Vector3.Forward)));
+                    f.speed = Vector3.Transform(Vector3.Backward * bounceSpeed, Matrix.CreateFromQuaternion(PointToTarget(f.pos, pos, Vector3.Forward)));
                 }
             }
 
@@ -658,10 +658,10 @@ namespace GartaTix
 
                 if (this.collision.Intersects(d.collision))
                 {
-                    float speed1 = currentSpeed - d.scale;
-                    if (speed1 <= 0) speed1 = .25f;
-                    speed = Vector3.Transform(Vector3.Backward * speed1, Matrix.CreateFromQuaternion(PointToTarget(pos, d.pos, Vector3.Forward)));
-                    d.speed = Vector3.Transform(Vector3.Backward * speed1, Matrix.CreateFromQuaternion(PointToTarget(d.pos, pos, Vector3.Forward)));
+                    float bounceSpeed = currentSpeed - d.scale;
+                    if (bounceSpeed <= 0) bounceSpeed = .25f;
+                    speed = Vector3.Transform(Vector3.Backward * bounceSpeed, Matrix.CreateFromQuaternion(PointToTarget(pos, d.pos, Vector3.Forward)));
+                    d.speed = Vector3.Transform(Vector3.Backward * bounceSpeed, Matrix.CreateFromQuaternion(PointToTarget(d.pos, pos, Vector3.Forward)));
                 }
 
                 // Debris and the station bounce off the map's X and Z edges by reversing their
@@ -695,10 +695,10 @@ namespace GartaTix
                 if (this.collision.Intersects(spaceStation.collision))
                 {
                     // The station counts as scale 5 for the bounce speed.
-                    float speed1 = currentSpeed - 5;
-                    if (speed1 <= 0) speed1 = .25f;
-                    speed = Vector3.Transform(Vector3.Backward * speed1, Matrix.CreateFromQuaternion(PointToTarget(pos, spaceStation.pos, Vector3.Forward)));
-                    spaceStation.speed = Vector3.Transform(Vector3.Backward * speed1, Matrix.CreateFromQuaternion(PointToTarget(spaceStation.pos, pos, Vector3.Forward)));
+                    float bounceSpeed = currentSpeed - 5;
+                    if (bounceSpeed <= 0) bounceSpeed = .25f;
+                    speed = Vector3.Transform(Vector3.Backward * bounceSpeed, Matrix.CreateFromQuaternion(PointToTarget(pos, spaceStation.pos, Vector3.Forward)));
+                    spaceStation.speed = Vector3.Transform(Vector3.Backward * bounceSpeed, Matrix.CreateFromQuaternion(PointToTarget(spaceStation.pos, pos, Vector3.Forward)));
                 }
 
                 if (spaceStation.collision.Center.X <= 0 || spaceStation.collision.Center.X > map.size.X || spaceStation.collision.Center.Z <= 0 || spaceStation.collision.Center.Z > map.size.Z)
@@ -797,16 +797,16 @@ namespace GartaTix
                     {
                         // Inside radarRange a blip is scaled so that radarRange maps to 64 pixels.
                         // For example, radarRange 1000 and an enemy 500 units east gives x + 32.
-                        float x2 = 64.0f / radarRange;
-                        Vector2 blip = (new Vector2(e.pos.X, e.pos.Z) - new Vector2(pos.X, pos.Z))  * x2;
+                        float pixelsPerUnit = 64.0f / radarRange;
+                        Vector2 blip = (new Vector2(e.pos.X, e.pos.Z) - new Vector2(pos.X, pos.Z))  * pixelsPerUnit;
                         batch.Draw(map.blipEnemyTex, new Vector2(64 + blip.X + 64, 504 - gridTex.Height + blip.Y + 64), new Rectangle(0, 0, map.blipEnemyTex.Width, map.blipEnemyTex.Height), Color.White, 0, Vector2.Zero, GetRadarDepth(e, camera), SpriteEffects.None, 0);
                     }
                     else
                     {
                         // Outside radarRange the offset is divided by the true distance, which
                         // pins the blip to the 64-pixel rim in the direction of the contact.
-                        float x2 = 64.0f / Vector3.Distance(pos, e.pos);
-                        Vector2 blip = (new Vector2(e.pos.X, e.pos.Z) - new Vector2(pos.X, pos.Z)) * x2;
+                        float pixelsPerUnit = 64.0f / Vector3.Distance(pos, e.pos);
+                        Vector2 blip = (new Vector2(e.pos.X, e.pos.Z) - new Vector2(pos.X, pos.Z)) * pixelsPerUnit;
                         batch.Draw(map.blipEnemyTex, new Vector2(64 + blip.X + 64, 504 - gridTex.Height + blip.Y + 64), new Rectangle(0, 0, map.blipEnemyTex.Width, map.blipEnemyTex.Height), Color.White, 0, Vector2.Zero, GetRadarDepth(e, camera), SpriteEffects.None, 0);
                     }
                 }
@@ -814,14 +814,14 @@ namespace GartaTix
                 {
                     if (Vector3.Distance(pos, e.pos) <= radarRange)
                     {
-                        float x2 = 64.0f / radarRange;
-                        Vector2 blip = (new Vector2(e.pos.X, e.pos.Z) - new Vector2(pos.X, pos.Z)) * x2;
+                        float pixelsPerUnit = 64.0f / radarRange;
+                        Vector2 blip = (new Vector2(e.pos.X, e.pos.Z) - new Vector2(pos.X, pos.Z)) * pixelsPerUnit;
                         batch.Draw(map.blipBossTex, new Vector2(64 + blip.X + 64, 504 - gridTex.Height + blip.Y + 64), new Rectangle(0, 0, map.blipEnemyTex.Width, map.blipEnemyTex.Height), Color.White, 0, Vector2.Zero, GetRadarDepth(e, camera), SpriteEffects.None, 0);
                     }
                     else
                     {
-                        float x2 = 64.0f / Vector3.Distance(pos, e.pos);
-                        Vector2 blip = (new Vector2(e.pos.X, e.pos.Z) - new Vector2(pos.X, pos.Z)) * x2;
+                        float pixelsPerUnit = 64.0f / Vector3.Distance(pos, e.pos);
+                        Vector2 blip = (new Vector2(e.pos.X, e.pos.Z) - new Vector2(pos.X, pos.Z)) * pixelsPerUnit;
                         batch.Draw(map.blipBossTex, new Vector2(64 + blip.X + 64, 504 - gridTex.Height + blip.Y + 64), new Rectangle(0, 0, map.blipEnemyTex.Width, map.blipEnemyTex.Height), Color.White, 0, Vector2.Zero, GetRadarDepth(e, camera), SpriteEffects.None, 0);
                     }
                 }
@@ -830,14 +830,14 @@ namespace GartaTix
             {
                 if (Vector3.Distance(pos, w.pos) <= radarRange)
                 {
-                    float x2 = 64.0f / radarRange;
-                    Vector2 blip = (new Vector2(w.pos.X, w.pos.Z) - new Vector2(pos.X, pos.Z)) * x2;
+                    float pixelsPerUnit = 64.0f / radarRange;
+                    Vector2 blip = (new Vector2(w.pos.X, w.pos.Z) - new Vector2(pos.X, pos.Z)) * pixelsPerUnit;
                     batch.Draw(map.blipTargetTex, new Vector2(64 + blip.X + 64, 504 - gridTex.Height + blip.Y + 64), new Rectangle(0, 0, map.blipEnemyTex.Width, map.blipEnemyTex.Height), Color.White, 0, Vector2.Zero, 1f, SpriteEffects.None, 0);
                 }
                 else
                 {
-                    float x2 = 64.0f / Vector3.Distance(pos, w.pos);
-                    Vector2 blip = (new Vector2(w.pos.X, w.pos.Z) - new Vector2(pos.X, pos.Z)) * x2;
+                    float pixelsPerUnit = 64.0f / Vector3.Distance(pos, w.pos);
+                    Vector2 blip = (new Vector2(w.pos.X, w.pos.Z) - new Vector2(pos.X, pos.Z)) * pixelsPerUnit;
                     batch.Draw(map.blipTargetTex, new Vector2(64 + blip.X + 64, 504 - gridTex.Height + blip.Y + 64), new Rectangle(0, 0, map.blipTargetTex.Width, map.blipTargetTex.Height), Color.White, 0, Vector2.Zero, 1f, SpriteEffects.None, 0);
                 }
             }
@@ -847,14 +847,14 @@ namespace GartaTix
                 {
                     if (Vector3.Distance(pos, f.pos) <= radarRange)
                     {
-                        float x2 = 64.0f / radarRange;
-                        Vector2 blip = (new Vector2(f.pos.X, f.pos.Z) - new Vector2(pos.X, pos.Z)) * x2;
+                        float pixelsPerUnit = 64.0f / radarRange;
+                        Vector2 blip = (new Vector2(f.pos.X, f.pos.Z) - new Vector2(pos.X, pos.Z)) * pixelsPerUnit;
                         batch.Draw(map.blipFriendlyTex, new Vector2(64 + blip.X + 64, 504 - gridTex.Height + blip.Y + 64), new Rectangle(0, 0, map.blipEnemyTex.Width, map.blipEnemyTex.Height), Color.White, 0, Vector2.Zero, 1f, SpriteEffects.None, 0);
                     }
                     else
                     {
-                        float x2 = 64.0f / Vector3.Distance(pos, f.pos);
-                        Vector2 blip = (new Vector2(f.pos.X, f.pos.Z) - new Vector2(pos.X, pos.Z)) * x2;
+                        float pixelsPerUnit = 64.0f / Vector3.Distance(pos, f.pos);
+                        Vector2 blip = (new Vector2(f.pos.X, f.pos.Z) - new Vector2(pos.X, pos.Z)) * pixelsPerUnit;
                         batch.Draw(map.blipFriendlyTex, new Vector2(64 + blip.X + 64, 504 - gridTex.Height + blip.Y + 64), new Rectangle(0, 0, map.blipFriendlyTex.Width, map.blipFriendlyTex.Height), Color.White, 0, Vector2.Zero, 1f, SpriteEffects.None, 0);
                     }
                 }
@@ -862,14 +862,14 @@ namespace GartaTix
                 {
                     if (Vector3.Distance(pos, f.pos) <= radarRange)
                     {
-                        float x2 = 64.0f / radarRange;
-                        Vector2 blip = (new Vector2(f.pos.X, f.pos.Z) - new Vector2(pos.X, pos.Z)) * x2;
+                        float pixelsPerUnit = 64.0f / radarRange;
+                        Vector2 blip = (new Vector2(f.pos.X, f.pos.Z) - new Vector2(pos.X, pos.Z)) * pixelsPerUnit;
                         batch.Draw(map.blipProtectTex, new Vector2(64 + blip.X + 64, 504 - gridTex.Height + blip.Y + 64), new Rectangle(0, 0, map.blipEnemyTex.Width, map.blipEnemyTex.Height), Color.White, 0, Vector2.Zero, 1f, SpriteEffects.None, 0);
                     }
                     else
                     {
-                        float x2 = 64.0f / Vector3.Distance(pos, f.pos);
-                        Vector2 blip = (new Vector2(f.pos.X, f.pos.Z) - new Vector2(pos.X, pos.Z)) * x2;
+                        float pixelsPerUnit = 64.0f / Vector3.Distance(pos, f.pos);
+                        Vector2 blip = (new Vector2(f.pos.X, f.pos.Z) - new Vector2(pos.X, pos.Z)) * pixelsPerUnit;
                         batch.Draw(map.blipProtectTex, new Vector2(64 + blip.X + 64, 504 - gridTex.Height + blip.Y + 64), new Rectangle(0, 0, map.blipFriendlyTex.Width, map.blipFriendlyTex.Height), Color.White, 0, Vector2.Zero, 1f, SpriteEffects.None, 0);
                     }
                 }
@@ -878,14 +878,14 @@ namespace GartaTix
             {
                 if (Vector3.Distance(pos, spaceStation.pos) <= radarRange)
                 {
-                    float x2 = 64.0f / radarRange;
-                    Vector2 blip = (new Vector2(spaceStation.pos.X, spaceStation.pos.Z) - new Vector2(pos.X, pos.Z)) * x2;
+                    float pixelsPerUnit = 64.0f / radarRange;
+                    Vector2 blip = (new Vector2(spaceStation.pos.X, spaceStation.pos.Z) - new Vector2(pos.X, pos.Z)) * pixelsPerUnit;
                     batch.Draw(map.blipFriendlyTex, new Vector2(64 + blip.X + 64, 504 - gridTex.Height + blip.Y + 64), new Rectangle(0, 0, map.blipEnemyTex.Width, map.blipEnemyTex.Height), Color.White, 0, Vector2.Zero, 1f, SpriteEffects.None, 0);
                 }
                 else
                 {
-                    float x2 = 64.0f / Vector3.Distance(pos, spaceStation.pos);
-                    Vector2 blip = (new Vector2(spaceStation.pos.X, spaceStation.pos.Z) - new Vector2(pos.X, pos.Z)) * x2;
+                    float pixelsPerUnit = 64.0f / Vector3.Distance(pos, spaceStation.pos);
+                    Vector2 blip = (new Vector2(spaceStation.pos.X, spaceStation.pos.Z) - new Vector2(pos.X, pos.Z)) * pixelsPerUnit;
                     batch.Draw(map.blipFriendlyTex, new Vector2(64 + blip.X + 64, 504 - gridTex.Height + blip.Y + 64), new Rectangle(0, 0, map.blipFriendlyTex.Width, map.blipFriendlyTex.Height), Color.White, 0, Vector2.Zero, 1f, SpriteEffects.None, 0);
                 }
             }
@@ -1128,12 +1128,12 @@ namespace GartaTix
                 }
 
                 float strongest = 0;
-                foreach (FriendlyShip e in otherShips)
+                foreach (FriendlyShip f in otherShips)
                 {
-                    if ((e.shields + e.armor) / 2 > strongest)
+                    if ((f.shields + f.armor) / 2 > strongest)
                     {
-                        strongest = (e.shields + e.armor) / 2;
-                        currentTarget = e;
+                        strongest = (f.shields + f.armor) / 2;
+                        currentTarget = f;
                     }
                 }
 
@@ -1153,12 +1153,12 @@ namespace GartaTix
                 }
 
                 float weakest = 10000;
-                foreach (FriendlyShip e in otherShips)
+                foreach (FriendlyShip f in otherShips)
                 {
-                    if ((e.shields + e.armor) / 2 < weakest)
+                    if ((f.shields + f.armor) / 2 < weakest)
                     {
-                        weakest = (e.shields + e.armor) / 2;
-                        currentTarget = e;
+                        weakest = (f.shields + f.armor) / 2;
+                        currentTarget = f;
                     }
                 }
 
@@ -1185,30 +1185,23 @@ namespace GartaTix
             float angle = (float)Math.Acos(Vector3.Dot(normal, forward));
             Vector3 cross = Vector3.Cross(forward, normal);
             cross.Normalize();
-            Quaternion quatern = Quaternion.CreateFromAxisAngle(cross, angle);
-            return quatern;
+            return Quaternion.CreateFromAxisAngle(cross, angle);
         }
 
         public float GetRadarX(Ship target, Camera camera)
         {
-            float x = 0f;
-
-            Vector3 rot = target.pos - pos;
+            Vector3 offset = target.pos - pos;
             // Rotates the offset by this ship's rot.Y, which gives X and Z in the ship's own
             // frame. The result is negated for screen orientation.
-            rot = Vector3.Transform(rot, Matrix.CreateRotationY(this.rot.Y));
-            x = -rot.X;
-            return x;
+            offset = Vector3.Transform(offset, Matrix.CreateRotationY(this.rot.Y));
+            return -offset.X;
         }
 
         public float GetRadarY(Ship target, Camera camera)
         {
-            float y = 0f;
-
-            Vector3 rot = target.pos - pos;
-            rot = Vector3.Transform(rot, Matrix.CreateRotationY(this.rot.Y));
-            y = -rot.Z;
-            return y;
+            Vector3 offset = target.pos - pos;
+            offset = Vector3.Transform(offset, Matrix.CreateRotationY(this.rot.Y));
+            return -offset.Z;
         }
 
         /// <summary>
@@ -1216,9 +1209,7 @@ namespace GartaTix
         /// </summary>
         public float GetRadarDepth(Ship target, Camera camera)
         {
-            float depth = 1f;
-
-            return depth;
+            return 1f;
         }
 
         /// <summary>
