@@ -65,7 +65,6 @@ namespace GartaTix
             // The look-at point sits 10 units along -Z from the menu offset, turned by rotation
             // together with up.
             ahead = Vector3.Transform((staticPos + new Vector3(0, 0, -10)), Matrix.CreateFromQuaternion(rotation));
-            ahead += Vector3.Zero;
             viewMatrix = Matrix.CreateLookAt(pos, ahead, up);
         }
 
@@ -73,13 +72,13 @@ namespace GartaTix
     Vector3 right, float pitch,
     Vector3 forward, float roll)
         {
-            Quaternion qYawRight = Quaternion.CreateFromAxisAngle(up, (float)yaw);
+            Quaternion qYawRight = Quaternion.CreateFromAxisAngle(up, yaw);
             qYawRight.Normalize();
 
-            Quaternion qPitchForward = Quaternion.CreateFromAxisAngle(right, (float)pitch);
+            Quaternion qPitchForward = Quaternion.CreateFromAxisAngle(right, pitch);
             qPitchForward.Normalize();
 
-            Quaternion qRollUp = Quaternion.CreateFromAxisAngle(forward, (float)roll);
+            Quaternion qRollUp = Quaternion.CreateFromAxisAngle(forward, roll);
             qRollUp.Normalize();
 
             // Yaw is applied outermost, then pitch, then roll; changing the multiplication order

@@ -90,8 +90,6 @@ namespace GartaTix
 
         public void Update(GameTime gametime, Camera camera, Ship player, List<EnemyShip> otherShips, Random rand, Vector3 size, GraphicsDevice device, TEA.Sound sound)
         {
-            int i;
-
             // All three timers count down in milliseconds and clamp at zero, so the "== 0" tests
             // below mean the timer has expired.
             tacticTimer -= gametime.ElapsedGameTime.Milliseconds;
@@ -107,14 +105,13 @@ namespace GartaTix
             if (thrustTimer <= 0) { thrustTimer = 0; }
 
             bool isEnemyNearby = false;
-            Vector3 distance;
             // An enemy counts as nearby when it sits inside an axis-aligned cube of half-width
             // radarRange, not a sphere. For example, with radarRange 500, an offset of (400, 400,
             // 400) is nearby even though its true distance is about 693.
             foreach (EnemyShip ship in otherShips)
             {
-                distance = this.pos - ship.pos;
-                if (Math.Abs(distance.X) < radarRange && Math.Abs(distance.Y) < radarRange && Math.Abs(distance.Z) < radarRange)
+                Vector3 offset = this.pos - ship.pos;
+                if (Math.Abs(offset.X) < radarRange && Math.Abs(offset.Y) < radarRange && Math.Abs(offset.Z) < radarRange)
                 {
                     isEnemyNearby = true;
                 }
@@ -331,7 +328,7 @@ namespace GartaTix
                 thrust.Update(gametime);
             }
 
-            for (i = thrusts.Count - 1; i >= 0; i--)
+            for (int i = thrusts.Count - 1; i >= 0; i--)
             {
                 if (thrusts[i].isDone)
                 {

@@ -46,7 +46,7 @@ namespace GartaTix {
         public bool failed = false;
         public bool won = false;
         public bool isActive = false;
-        public int missionCounter;
+        public int timeLimit;
         public int sector;
         public int rank;
         public string music;
@@ -116,7 +116,7 @@ namespace GartaTix {
             }
             // Time limit in seconds, compared against minutes/1000; for example, 90 means the
             // mission ends 90 s after the clock starts.
-            this.missionCounter = int.Parse(line[10]);
+            this.timeLimit = int.Parse(line[10]);
             this.enemies = line[11].Split('#');
             this.numEnemies = line[12].Split('#');
             this.allies = line[13].Split('#');
@@ -164,18 +164,18 @@ namespace GartaTix {
             // Counts as won as soon as no boss remains in map.ships, which includes a map that
             // never had one.
             if (this.success == Success.KillBoss) {
-                bool b = true;
+                bool noBossLeft = true;
                 foreach(EnemyShip e in map.ships) {
                     if(e.isBoss)
-                        b=false;
+                        noBossLeft=false;
                 }
-                if(b)
+                if(noBossLeft)
                     won=true;
             }
             // minutes/1000 is total elapsed seconds within the hour, because minutes holds
             // milliseconds.
             if (this.success == Success.SurviveForTime &&
-                this.minutes/1000 >this.missionCounter)
+                this.minutes/1000 >this.timeLimit)
             {
                 won = true;
             }
@@ -196,16 +196,16 @@ namespace GartaTix {
             // Counts as failed as soon as no boss remains among the allies, which includes a map
             // that never had one.
             if (this.failure == Failure.AllyBossDestroyed) {
-                bool b = true;
+                bool noBossLeft = true;
                 foreach(FriendlyShip e in map.allyShips) {
                     if(e.isBoss)
-                        b=false;
+                        noBossLeft=false;
                 }
-                if(b)
+                if(noBossLeft)
                     failed=true;
             }
             if (this.failure == Failure.OverTimeLimit &&
-                this.minutes/1000 > this.missionCounter)
+                this.minutes/1000 > this.timeLimit)
             {
                 failed = true;
             }
@@ -226,8 +226,8 @@ namespace GartaTix {
             batch.Draw(boundary, new Rectangle(64, 128, 128, 32), new Color(255, 255, 255, 100));
             batch.Draw(system.borderTex, new Rectangle(56, 128, 144, 32), Color.White);
 
-            int a = 0;//total armor bar length
-            int s = 0;//total shield bar length
+            int barLength = 0;//filled length of the current bar
+            int shieldLength = 0;//filled length of the shield bar
             int i = 0;//row counter for the stacked bars
             if (success == Success.KillBoss) {
                 foreach(EnemyShip n in map.ships) {
@@ -235,14 +235,14 @@ namespace GartaTix {
                             // Scales to a 400 px bar; for example, armor 50 of maxArmor 200 gives
                             // 100 px. Only the last boss in the list is shown, and with no boss
                             // left the bar stays at 0.
-                            a = (int)(400f / n.maxArmor * n.armor);
-                            s = (int)(400f / n.maxShields * n.shields);
+                            barLength = (int)(400f / n.maxArmor * n.armor);
+                            shieldLength = (int)(400f / n.maxShields * n.shields);
                         }
                 }
                 // Each extra bar drops down 32 px by using row counter i.
                 batch.Draw(boundary, new Rectangle(224, 96 + 32*i, 400, 32), new Color(200, 150, 150));
-                batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, a, 32), new Color(200, 50, 50));
-                batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, s, 32), new Color(50, 50, 200));
+                batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, barLength, 32), new Color(200, 50, 50));
+                batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, shieldLength, 32), new Color(50, 50, 200));
                 batch.Draw(system.borderTex, new Rectangle(216, 96 + 32 * i, 416, 32), Color.White);
                 font.Draw(batch, font.medium, "Boss: ", new Vector2(224, 96 + 48 * i), Color.White);
                 i++;
@@ -251,18 +251,18 @@ namespace GartaTix {
             if (success == Success.DestroyAllTargets || success == Success.ReachAllWaypoints) {
                 // The bar shrinks as waypoints are removed; for example, 3 of 12 left gives 100
                 // px.
-                a = (int)(400f / map.maxWayPoints * map.wayPoints.Count);
+                barLength = (int)(400f / map.maxWayPoints * map.wayPoints.Count);
                 batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, 400, 32), new Color(150, 150, 200));
-                batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, a, 32), new Color(50, 50, 200));
+                batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, barLength, 32), new Color(50, 50, 200));
                 batch.Draw(system.borderTex, new Rectangle(216, 96 + 32 * i, 416, 32), Color.White);
                 font.Draw(batch, font.medium, "Targets: " + map.wayPoints.Count, new Vector2(224, 96 + 32 * i), Color.White);
                 i++;
             }
 
             if (success == Success.KillAllEnemies) {
-                a = (int)(400f / map.maxEnemies * map.ships.Count);
+                barLength = (int)(400f / map.maxEnemies * map.ships.Count);
                 batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, 400, 32), new Color(200, 150, 150));
-                batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, a, 32), new Color(200, 50, 50));
+                batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, barLength, 32), new Color(200, 50, 50));
                 batch.Draw(system.borderTex, new Rectangle(216, 96 + 32 * i, 416, 32), Color.White);
                 font.Draw(batch, font.medium, "Threats: " + map.ships.Count, new Vector2(224, 96 + 32 * i), Color.White);
                 i++;
@@ -271,22 +271,22 @@ namespace GartaTix {
             if (success == Success.SurviveForTime) {
                 // Fills as time passes; for example, a 120 s limit with 60000 ms elapsed gives 200
                 // px. The value is clamped so the bar stops growing after the limit.
-                a = (int)(400f / missionCounter * minutes/1000);
-                if (a >= 400)
-                    a = 400;
+                barLength = (int)(400f / timeLimit * minutes/1000);
+                if (barLength >= 400)
+                    barLength = 400;
                 batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, 400, 32), new Color(200, 150, 200));
-                batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, a, 32), new Color(200, 50, 200));
+                batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, barLength, 32), new Color(200, 50, 200));
                 batch.Draw(system.borderTex, new Rectangle(216, 96 + 32 * i, 416, 32), Color.White);
                 font.Draw(batch, font.medium, "Survive: ", new Vector2(224, 96 + 32 * i), Color.White);
                 i++;
             }
 
             if (failure == Failure.OverTimeLimit) {
-                a = (int)(400f / missionCounter * minutes / 1000);
-                if (a >= 400)
-                    a = 400;
+                barLength = (int)(400f / timeLimit * minutes / 1000);
+                if (barLength >= 400)
+                    barLength = 400;
                 batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, 400, 32), new Color(200, 200, 150));
-                batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, a, 32), new Color(200, 200, 50));
+                batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, barLength, 32), new Color(200, 200, 50));
                 batch.Draw(system.borderTex, new Rectangle(216, 96 + 32 * i, 416, 32), Color.White);
                 font.Draw(batch, font.medium, "Time Remaining: ", new Vector2(224, 96 + 32 * i), Color.White);
                 i++;
@@ -295,22 +295,22 @@ namespace GartaTix {
             if (failure == Failure.AllyBossDestroyed) {
                 foreach (FriendlyShip n in map.allyShips) {
                     if (n.isBoss) {
-                        a = (int)(400f / n.maxArmor * n.armor);
-                        s = (int)(400f / n.maxShields * n.shields);
+                        barLength = (int)(400f / n.maxArmor * n.armor);
+                        shieldLength = (int)(400f / n.maxShields * n.shields);
                     }
                 }
                 batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, 400, 32), new Color(150, 200, 150));
-                batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, a, 32), new Color(50, 200, 50));
-                batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, s, 32), new Color(50, 50, 200));
+                batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, barLength, 32), new Color(50, 200, 50));
+                batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, shieldLength, 32), new Color(50, 50, 200));
                 batch.Draw(system.borderTex, new Rectangle(216, 96 + 32 * i, 416, 32), Color.White);
                 font.Draw(batch, font.medium, "Ally: ", new Vector2(224, 96 + 32 * i), Color.White);
                 i++;
             }
 
             if (failure == Failure.AllAlliesDestroyed) {
-                a = (int)(400f / map.maxAllies * map.allyShips.Count);
+                barLength = (int)(400f / map.maxAllies * map.allyShips.Count);
                 batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, 400, 32), new Color(200, 150, 150));
-                batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, a, 32), new Color(50, 200, 50));
+                batch.Draw(boundary, new Rectangle(224, 96 + 32 * i, barLength, 32), new Color(50, 200, 50));
                 batch.Draw(system.borderTex, new Rectangle(216, 96 + 32 * i, 416, 32), Color.White);
                 font.Draw(batch, font.medium, "Allies: " , new Vector2(224, 96 + 32 * i), Color.White);
                 i++;

@@ -53,8 +53,8 @@ namespace GartaTix
                 // centred on it, not a sphere.
                 if (target == null)
                 {
-                    Vector3 nomaddist = player.pos - pos;
-                    if (Math.Abs(nomaddist.X) < 64 && Math.Abs(nomaddist.Y) < 64 && Math.Abs(nomaddist.Z) < 64)
+                    Vector3 offset = player.pos - pos;
+                    if (Math.Abs(offset.X) < 64 && Math.Abs(offset.Y) < 64 && Math.Abs(offset.Z) < 64)
                     {
                         isReached = true;
                     }

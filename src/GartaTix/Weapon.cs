@@ -67,40 +67,39 @@ namespace GartaTix
             StreamReader sr = new StreamReader("Data/Database/Weapons.txt");
             // Skips the header row so it is never parsed as data.
             sr.ReadLine();
-            string tempInput = sr.ReadLine();
-            string[] tempString = tempInput.Split('\t');
+            string[] columns = sr.ReadLine().Split('\t');
 
             // Linear scan with exact, case-sensitive comparison. The first matching row wins, so
             // later duplicates are ignored.
-            while (tempString[0] != filename)
+            while (columns[0] != filename)
             {
-                tempString = sr.ReadLine().Split('\t');
+                columns = sr.ReadLine().Split('\t');
             }
 
             // Column layout is fixed by position: 0 name, 1-4 model and texture paths, 5-12
             // integers, 13-14 floats, 15 target texture, 16 fire sound. Reordering the file's
             // columns silently shifts every stat.
-            name = tempString[0];
-            bulletModelPath = tempString[1];
-            bulletTexPath = tempString[2];
-            explosionModelPath = tempString[3];
-            explosionTexPath = tempString[4];
-            explosionType = int.Parse(tempString[5]);
-            reloadRate = int.Parse(tempString[6]);
-            range = int.Parse(tempString[7]);
-            speed = int.Parse(tempString[8]);
-            armorAttack = int.Parse(tempString[9]);
-            shieldAttack = int.Parse(tempString[10]);
-            numShots = int.Parse(tempString[11]);
-            maxAmmo = int.Parse(tempString[12]);
+            name = columns[0];
+            bulletModelPath = columns[1];
+            bulletTexPath = columns[2];
+            explosionModelPath = columns[3];
+            explosionTexPath = columns[4];
+            explosionType = int.Parse(columns[5]);
+            reloadRate = int.Parse(columns[6]);
+            range = int.Parse(columns[7]);
+            speed = int.Parse(columns[8]);
+            armorAttack = int.Parse(columns[9]);
+            shieldAttack = int.Parse(columns[10]);
+            numShots = int.Parse(columns[11]);
+            maxAmmo = int.Parse(columns[12]);
             // A freshly built weapon always starts fully loaded.
             ammo = maxAmmo;
             // Invariant culture keeps "0.5" parsing the same on systems whose decimal separator is
             // a comma.
-            tracking = float.Parse(tempString[13], System.Globalization.CultureInfo.InvariantCulture);
-            accuracy = float.Parse(tempString[14], System.Globalization.CultureInfo.InvariantCulture);
-            targetTexPath = tempString[15];
-            fireSound = tempString[16];
+            tracking = float.Parse(columns[13], System.Globalization.CultureInfo.InvariantCulture);
+            accuracy = float.Parse(columns[14], System.Globalization.CultureInfo.InvariantCulture);
+            targetTexPath = columns[15];
+            fireSound = columns[16];
             sr.Close();
             target = null;
 
@@ -173,7 +172,7 @@ namespace GartaTix
                 // component in [-accuracy, accuracy]. It is rotated into world space and the
                 // ship's velocity is added so shots inherit its motion. Example: speed 20,
                 // accuracy 2 gives a local velocity between (-2,0,20) and (2,0,20).
-                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3(1f * (float)(((rand.NextDouble() * 2) - 1) * (double)this.accuracy), 0, (float)speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
+                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3((float)(((rand.NextDouble() * 2) - 1) * this.accuracy), 0, speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
             }
             else if (this.numShots == 2)
             {
@@ -184,12 +183,12 @@ namespace GartaTix
 
                 // Each shot draws its own random spread, so the twin shots do not fly exactly
                 // parallel.
-                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3(1f * (float)(((rand.NextDouble() * 2) - 1) * (double)this.accuracy), 0, (float)speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
+                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3((float)(((rand.NextDouble() * 2) - 1) * this.accuracy), 0, speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
 
                 this.bullets.Add(new Particle(this.range, this.speed, this.tracking, player.rotation));
                 this.bullets[this.bullets.Count - 1].pos = player.pos + Vector3.Transform(new Vector3(-16, 0, 0), Matrix.CreateFromQuaternion(player.rotation));
 
-                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3(1f * (float)(((rand.NextDouble() * 2) - 1) * (double)this.accuracy), 0, (float)speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
+                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3((float)(((rand.NextDouble() * 2) - 1) * this.accuracy), 0, speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
             }
             else if (this.numShots == 3)
             {
@@ -197,17 +196,17 @@ namespace GartaTix
                 this.bullets.Add(new Particle(this.range, this.speed, this.tracking, player.rotation));
                 this.bullets[this.bullets.Count - 1].pos = player.pos;
 
-                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3(1f * (float)(((rand.NextDouble() * 2) - 1) * (double)this.accuracy), 0, (float)speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
+                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3((float)(((rand.NextDouble() * 2) - 1) * this.accuracy), 0, speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
 
                 this.bullets.Add(new Particle(this.range, this.speed, this.tracking, player.rotation));
                 this.bullets[this.bullets.Count - 1].pos = player.pos + Vector3.Transform(new Vector3(16, 0, 0), Matrix.CreateFromQuaternion(player.rotation));
 
-                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3(1f * (float)(((rand.NextDouble() * 2) - 1) * (double)this.accuracy), 0, (float)speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
+                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3((float)(((rand.NextDouble() * 2) - 1) * this.accuracy), 0, speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
 
                 this.bullets.Add(new Particle(this.range, this.speed, this.tracking, player.rotation));
                 this.bullets[this.bullets.Count - 1].pos = player.pos + Vector3.Transform(new Vector3(-16, 0, 0), Matrix.CreateFromQuaternion(player.rotation));
 
-                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3(1f * (float)(((rand.NextDouble() * 2) - 1) * (double)this.accuracy), 0, (float)speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
+                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3((float)(((rand.NextDouble() * 2) - 1) * this.accuracy), 0, speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
             }
             // Reload starts from the moment of firing, regardless of how many shots were spawned.
             this.reloadTimer = this.reloadRate;
@@ -217,93 +216,93 @@ namespace GartaTix
         /// <summary>
         /// Same volley pattern as the player overload, taking the pose from an enemy ship.
         /// </summary>
-        public void Fire(Camera camera, GraphicsDevice device, EnemyShip player)
+        public void Fire(Camera camera, GraphicsDevice device, EnemyShip shooter)
         {
             if (this.numShots == 1)
             {
-                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, player.rotation));
-                this.bullets[this.bullets.Count - 1].pos = player.pos;
+                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, shooter.rotation));
+                this.bullets[this.bullets.Count - 1].pos = shooter.pos;
 
-                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3(1f * (float)(((rand.NextDouble() * 2) - 1) * (double)this.accuracy), 0, (float)speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
+                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3((float)(((rand.NextDouble() * 2) - 1) * this.accuracy), 0, speed), Matrix.CreateFromQuaternion(shooter.rotation)) + shooter.speed;
             }
             else if (this.numShots == 2)
             {
-                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, player.rotation));
-                this.bullets[this.bullets.Count - 1].pos = player.pos + Vector3.Transform(new Vector3(16, 0, 0), Matrix.CreateFromQuaternion(player.rotation));
+                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, shooter.rotation));
+                this.bullets[this.bullets.Count - 1].pos = shooter.pos + Vector3.Transform(new Vector3(16, 0, 0), Matrix.CreateFromQuaternion(shooter.rotation));
 
-                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3(1f * (float)(((rand.NextDouble() * 2) - 1) * (double)this.accuracy), 0, (float)speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
+                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3((float)(((rand.NextDouble() * 2) - 1) * this.accuracy), 0, speed), Matrix.CreateFromQuaternion(shooter.rotation)) + shooter.speed;
 
-                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, player.rotation));
-                this.bullets[this.bullets.Count - 1].pos = player.pos + Vector3.Transform(new Vector3(-16, 0, 0), Matrix.CreateFromQuaternion(player.rotation));
+                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, shooter.rotation));
+                this.bullets[this.bullets.Count - 1].pos = shooter.pos + Vector3.Transform(new Vector3(-16, 0, 0), Matrix.CreateFromQuaternion(shooter.rotation));
 
-                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3(1f * (float)(((rand.NextDouble() * 2) - 1) * (double)this.accuracy), 0, (float)speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
+                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3((float)(((rand.NextDouble() * 2) - 1) * this.accuracy), 0, speed), Matrix.CreateFromQuaternion(shooter.rotation)) + shooter.speed;
             }
             else if (this.numShots == 3)
             {
-                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, player.rotation));
-                this.bullets[this.bullets.Count - 1].pos = player.pos;
+                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, shooter.rotation));
+                this.bullets[this.bullets.Count - 1].pos = shooter.pos;
 
-                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3(1f * (float)(((rand.NextDouble() * 2) - 1) * (double)this.accuracy), 0, (float)speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
+                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3((float)(((rand.NextDouble() * 2) - 1) * this.accuracy), 0, speed), Matrix.CreateFromQuaternion(shooter.rotation)) + shooter.speed;
 
-                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, player.rotation));
-                this.bullets[this.bullets.Count - 1].pos = player.pos + Vector3.Transform(new Vector3(16, 0, 0), Matrix.CreateFromQuaternion(player.rotation));
+                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, shooter.rotation));
+                this.bullets[this.bullets.Count - 1].pos = shooter.pos + Vector3.Transform(new Vector3(16, 0, 0), Matrix.CreateFromQuaternion(shooter.rotation));
 
-                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3(1f * (float)(((rand.NextDouble() * 2) - 1) * (double)this.accuracy), 0, (float)speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
+                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3((float)(((rand.NextDouble() * 2) - 1) * this.accuracy), 0, speed), Matrix.CreateFromQuaternion(shooter.rotation)) + shooter.speed;
 
-                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, player.rotation));
-                this.bullets[this.bullets.Count - 1].pos = player.pos + Vector3.Transform(new Vector3(-16, 0, 0), Matrix.CreateFromQuaternion(player.rotation));
+                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, shooter.rotation));
+                this.bullets[this.bullets.Count - 1].pos = shooter.pos + Vector3.Transform(new Vector3(-16, 0, 0), Matrix.CreateFromQuaternion(shooter.rotation));
 
-                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3(1f * (float)(((rand.NextDouble() * 2) - 1) * (double)this.accuracy), 0, (float)speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
+                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3((float)(((rand.NextDouble() * 2) - 1) * this.accuracy), 0, speed), Matrix.CreateFromQuaternion(shooter.rotation)) + shooter.speed;
             }
             this.reloadTimer = this.reloadRate;
-            this.rotation = player.rotation;
+            this.rotation = shooter.rotation;
         }
 
         /// <summary>
         /// Same volley pattern again for a friendly ship. The three overloads must be kept in step
         /// by hand.
         /// </summary>
-        public void Fire(Camera camera, GraphicsDevice device, FriendlyShip player)
+        public void Fire(Camera camera, GraphicsDevice device, FriendlyShip shooter)
         {
             if (this.numShots == 1)
             {
-                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, player.rotation));
-                this.bullets[this.bullets.Count - 1].pos = player.pos;
+                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, shooter.rotation));
+                this.bullets[this.bullets.Count - 1].pos = shooter.pos;
 
-                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3(1f * (float)(((rand.NextDouble() * 2) - 1) * (double)this.accuracy), 0, (float)speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
+                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3((float)(((rand.NextDouble() * 2) - 1) * this.accuracy), 0, speed), Matrix.CreateFromQuaternion(shooter.rotation)) + shooter.speed;
             }
             else if (this.numShots == 2)
             {
-                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, player.rotation));
-                this.bullets[this.bullets.Count - 1].pos = player.pos + Vector3.Transform(new Vector3(16, 0, 0), Matrix.CreateFromQuaternion(player.rotation));
+                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, shooter.rotation));
+                this.bullets[this.bullets.Count - 1].pos = shooter.pos + Vector3.Transform(new Vector3(16, 0, 0), Matrix.CreateFromQuaternion(shooter.rotation));
 
-                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3(1f * (float)(((rand.NextDouble() * 2) - 1) * (double)this.accuracy), 0, (float)speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
+                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3((float)(((rand.NextDouble() * 2) - 1) * this.accuracy), 0, speed), Matrix.CreateFromQuaternion(shooter.rotation)) + shooter.speed;
 
-                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, player.rotation));
-                this.bullets[this.bullets.Count - 1].pos = player.pos + Vector3.Transform(new Vector3(-16, 0, 0), Matrix.CreateFromQuaternion(player.rotation));
+                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, shooter.rotation));
+                this.bullets[this.bullets.Count - 1].pos = shooter.pos + Vector3.Transform(new Vector3(-16, 0, 0), Matrix.CreateFromQuaternion(shooter.rotation));
 
-                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3(1f * (float)(((rand.NextDouble() * 2) - 1) * (double)this.accuracy), 0, (float)speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
+                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3((float)(((rand.NextDouble() * 2) - 1) * this.accuracy), 0, speed), Matrix.CreateFromQuaternion(shooter.rotation)) + shooter.speed;
             }
             else if (this.numShots == 3)
             {
-                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, player.rotation));
-                this.bullets[this.bullets.Count - 1].pos = player.pos;
+                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, shooter.rotation));
+                this.bullets[this.bullets.Count - 1].pos = shooter.pos;
 
-                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3(1f * (float)(((rand.NextDouble() * 2) - 1) * (double)this.accuracy), 0, (float)speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
+                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3((float)(((rand.NextDouble() * 2) - 1) * this.accuracy), 0, speed), Matrix.CreateFromQuaternion(shooter.rotation)) + shooter.speed;
 
-                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, player.rotation));
-                this.bullets[this.bullets.Count - 1].pos = player.pos + Vector3.Transform(new Vector3(16, 0, 0), Matrix.CreateFromQuaternion(player.rotation));
+                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, shooter.rotation));
+                this.bullets[this.bullets.Count - 1].pos = shooter.pos + Vector3.Transform(new Vector3(16, 0, 0), Matrix.CreateFromQuaternion(shooter.rotation));
 
-                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3(1f * (float)(((rand.NextDouble() * 2) - 1) * (double)this.accuracy), 0, (float)speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
+                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3((float)(((rand.NextDouble() * 2) - 1) * this.accuracy), 0, speed), Matrix.CreateFromQuaternion(shooter.rotation)) + shooter.speed;
 
-                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, player.rotation));
-                this.bullets[this.bullets.Count - 1].pos = player.pos + Vector3.Transform(new Vector3(-16, 0, 0), Matrix.CreateFromQuaternion(player.rotation));
+                this.bullets.Add(new Particle(this.range, this.speed, this.tracking, shooter.rotation));
+                this.bullets[this.bullets.Count - 1].pos = shooter.pos + Vector3.Transform(new Vector3(-16, 0, 0), Matrix.CreateFromQuaternion(shooter.rotation));
 
-                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3(1f * (float)(((rand.NextDouble() * 2) - 1) * (double)this.accuracy), 0, (float)speed), Matrix.CreateFromQuaternion(player.rotation)) + player.speed;
+                this.bullets[this.bullets.Count - 1].speed = Vector3.Transform(new Vector3((float)(((rand.NextDouble() * 2) - 1) * this.accuracy), 0, speed), Matrix.CreateFromQuaternion(shooter.rotation)) + shooter.speed;
             }
 
             this.reloadTimer = this.reloadRate;
-            this.rotation = player.rotation;
+            this.rotation = shooter.rotation;
         }
         /// <summary>
         /// Spawns a small hit effect at the bullet's position, drifting back along the given ship's

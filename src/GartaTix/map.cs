@@ -143,9 +143,9 @@ namespace GartaTix
                 if (line == "#Debris")
                 {
                     string type = reader.ReadLine();
-                    int num = int.Parse(reader.ReadLine());
-                    // Each of the num pieces is scattered at random on the floor plane.
-                    for (int i = 0; i < num; i++)
+                    int count = int.Parse(reader.ReadLine());
+                    // Each of the count pieces is scattered at random on the floor plane.
+                    for (int i = 0; i < count; i++)
                     {
                         debris.Add(new Debris(type, rand, new Vector3(rand.Next((int)size.X), 0, rand.Next((int)size.Z))));
                     }
@@ -401,7 +401,7 @@ namespace GartaTix
                 {
                     effect.TextureEnabled = true;
                     effect.World = transforms[mesh.ParentBone.Index] * Matrix.CreateScale(new Vector3(size.X, 1, 4))
-                                * Matrix.CreateTranslation(new Vector3(0, 0, (float)((int)size.Z - 4)));
+                                * Matrix.CreateTranslation(new Vector3(0, 0, (int)size.Z - 4));
                     effect.View = camera.viewMatrix;
                     effect.Projection = Matrix.CreatePerspectiveFieldOfView(MathHelper.ToRadians(45.0f), aspectRatio, 1.0f, 2000.0f);
                     effect.Texture = particleTex;
@@ -418,13 +418,13 @@ namespace GartaTix
         /// <returns>true if the position is within range.  False otherwise.</returns>
 		public bool IsOnScreen(Vector3 source, Vector3 position)
 		{
-            bool isTrue = false;
+            bool isInRange = false;
             // Strictly less than 700 units away counts as on screen.
             if (Vector3.Distance(source, position) < 700)
 			{
-                isTrue = true;
+                isInRange = true;
 			}
-			return isTrue;
+			return isInRange;
 		}
 		#endregion
     }
