@@ -789,7 +789,7 @@ namespace SpaceAdventure
                 {
                     stars.Add(new Particle());
                     // Star Equip
-                    stars[stars.Count - 1].pos = new Vector3(rand.Next((int)1000)-500, rand.Next((int)800)-400, rand.Next((int)300) - 1200) + camera.pos;
+                    stars[stars.Count - 1].pos = new Vector3(rand.Next(1000)-500, rand.Next(800)-400, rand.Next(300) - 1200) + camera.pos;
                     stars[stars.Count - 1].speed = new Vector3(-4, 0, 0);
                     stars[stars.Count - 1].rotation = Quaternion.CreateFromYawPitchRoll(0, 1.57f, 0);
                 }
@@ -1282,10 +1282,10 @@ namespace SpaceAdventure
                     page = 2;
                 if (pos[0].Y > 32)
                     page = 3;
-                int slotShip = 11 * page;
+                int slotAbility = 11 * page;
 
                 // delivering each page
-                for (firstAbility = slotShip; firstAbility <= slotShip + 10; firstAbility++)
+                for (firstAbility = slotAbility; firstAbility <= slotAbility + 10; firstAbility++)
                 {
                     if (firstAbility < abilities.Count)
                     {
@@ -1328,7 +1328,7 @@ namespace SpaceAdventure
             {
                 font.Draw(batch, font.medium, "ID", new Vector2(128, 128), font.color);
                 font.Draw(batch, font.medium, "Status", new Vector2(416, 128), font.color);
-                Color missionColor = new Color(100, 100, 100);
+                Color unlockedColor = new Color(100, 100, 100);
 
                 // pages constants for displaying missions
                 int firstAchievement = 0;
@@ -1339,15 +1339,15 @@ namespace SpaceAdventure
                     page = 2;
                 if (pos[0].Y > 32)
                     page = 3;
-                int slotShip = 11 * page;
+                int slotAchievement = 11 * page;
 
                 // delivering each page
-                for (firstAchievement = slotShip; firstAchievement <= slotShip + 10; firstAchievement++)
+                for (firstAchievement = slotAchievement; firstAchievement <= slotAchievement + 10; firstAchievement++)
                 {
                     if (firstAchievement < achievements.Count)
                     {
                         // Placeholder obligation colors
-                        missionColor = font.color;
+                        unlockedColor = font.color;
 
                         // display and color
                         font.Draw(batch, font.medium, achievements[firstAchievement].handle + "", new Vector2(160, 160 + 36 * (firstAchievement - (11 * page)) - 32 * 12 * (int)(pos[1].Y / 11)));
@@ -1356,7 +1356,7 @@ namespace SpaceAdventure
                         if (achievements[firstAchievement].isUnlocked)
                         {
                             batch.Draw(achievements[firstAchievement].tex, new Vector2(96, 160 + 36 * (firstAchievement - (11 * page)) - 32 * 12 * (int)(pos[1].Y / 11)), Color.White);
-                            font.Draw(batch, font.medium, "Unlocked!", new Vector2(448, 160 + 36 * (firstAchievement - (11 * page)) - 32 * 12 * (int)(pos[1].Y / 11)), missionColor);
+                            font.Draw(batch, font.medium, "Unlocked!", new Vector2(448, 160 + 36 * (firstAchievement - (11 * page)) - 32 * 12 * (int)(pos[1].Y / 11)), unlockedColor);
                         }
                         else
                         {
@@ -1478,7 +1478,7 @@ namespace SpaceAdventure
             {
                 // Pages variables
                 Color missionColor = new Color(100, 100, 100);
-                int firstMissionToShow = 0;
+                int firstSave = 0;
                 int page = 0;
                 // Save slots take 64 px each, two text lines, so a page holds 8: slots 0–7 are
                 // page 0, 8–15 page 1, and so on.
@@ -1488,25 +1488,25 @@ namespace SpaceAdventure
                     page = 2;
                 if (pos[layer].Y > 23)
                     page = 3;
-                int slotMissionToShow = 8 * page;
+                int slotSave = 8 * page;
 
                 // Writing of the files
-                for (firstMissionToShow = slotMissionToShow; firstMissionToShow <= slotMissionToShow + 7; firstMissionToShow++)
+                for (firstSave = slotSave; firstSave <= slotSave + 7; firstSave++)
                 {
-                    if (firstMissionToShow < system.saveFiles.Count)
+                    if (firstSave < system.saveFiles.Count)
                     {
                         // A gametime of 0 marks an empty slot.
-                        if (system.saveFiles[firstMissionToShow].gametime != 0)
+                        if (system.saveFiles[firstSave].gametime != 0)
                         {
                             // The stored play time parts are in milliseconds, so they are divided
                             // by 3 600 000, 60 000 and 1000 to get hours, minutes and seconds.
-                            font.Draw(batch, font.medium, "Time: " + (system.saveFiles[firstMissionToShow].hours_played / 3600000) + ":" + (system.saveFiles[firstMissionToShow].minutes_played / 60000) + ":" + (system.saveFiles[firstMissionToShow].seconds_played / 1000),
-                                new Vector2(64, 64 + (64 * (firstMissionToShow - (8 * page)))));
-                            font.Draw(batch, font.medium, "Credits: " + system.saveFiles[firstMissionToShow].credits, new Vector2(64, 96 + (64 * (firstMissionToShow - (8 * page)))));
+                            font.Draw(batch, font.medium, "Time: " + (system.saveFiles[firstSave].hours_played / 3600000) + ":" + (system.saveFiles[firstSave].minutes_played / 60000) + ":" + (system.saveFiles[firstSave].seconds_played / 1000),
+                                new Vector2(64, 64 + (64 * (firstSave - (8 * page)))));
+                            font.Draw(batch, font.medium, "Credits: " + system.saveFiles[firstSave].credits, new Vector2(64, 96 + (64 * (firstSave - (8 * page)))));
                         }
-                        if (system.saveFiles[firstMissionToShow].gametime == 0)
+                        if (system.saveFiles[firstSave].gametime == 0)
                         {
-                            font.Draw(batch, font.large, "--EMPTY--", new Vector2(64, 64 + (64 * (firstMissionToShow - (8 * page)))));
+                            font.Draw(batch, font.large, "--EMPTY--", new Vector2(64, 64 + (64 * (firstSave - (8 * page)))));
                         }
                     }
                 }

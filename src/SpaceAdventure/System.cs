@@ -80,8 +80,8 @@ namespace SpaceAdventure
             container.CreateDirectory(folder);
             // OpenOrCreate does not truncate, so a shorter new save leaves the old trailing lines
             // in the file.
-            Stream stream2 = container.OpenFile(folder + "system_" + pos+".tea", FileMode.OpenOrCreate);
-            StreamWriter sw = new StreamWriter(stream2);
+            Stream stream = container.OpenFile(folder + "system_" + pos+".tea", FileMode.OpenOrCreate);
+            StreamWriter sw = new StreamWriter(stream);
             // The first four lines (seconds, minutes, hours, credits) are also read by
             // LoadSaveFiles for the slot summary.
             sw.WriteLine(clock.seconds);
@@ -98,65 +98,65 @@ namespace SpaceAdventure
             sw.WriteLine(player.name);
             sw.WriteLine(player.xp);
             // Lists are joined with '#', so names must not contain '#'.
-            string ranks = "";
+            string line = "";
             foreach (int r in player.sectorRanks)
             {
-                ranks += r + "#";
+                line += r + "#";
             }
             // Dropping the trailing '#' throws on an empty list. The catch then leaves the file
             // partly written.
-            ranks = ranks.Remove(ranks.Length - 1, 1);
-            sw.WriteLine(ranks);
+            line = line.Remove(line.Length - 1, 1);
+            sw.WriteLine(line);
 
 
-            ranks = "";
+            line = "";
             foreach (GartaTix.Mission m in missions)
             {
-                ranks += m.name + "#";
+                line += m.name + "#";
             }
-            ranks = ranks.Remove(ranks.Length - 1, 1);
-            sw.WriteLine(ranks);
-            ranks = "";
+            line = line.Remove(line.Length - 1, 1);
+            sw.WriteLine(line);
+            line = "";
             // Flags are written as True/False so that bool.Parse can read them back.
             foreach (GartaTix.Mission m in missions)
             {
-                ranks += m.isVr + "#";
+                line += m.isVr + "#";
             }
-            ranks = ranks.Remove(ranks.Length - 1, 1);
-            sw.WriteLine(ranks);
+            line = line.Remove(line.Length - 1, 1);
+            sw.WriteLine(line);
 
 
-            ranks = "";
+            line = "";
             foreach (GartaTix.SupportAbility m in abilities)
             {
-                ranks += m.name + "#";
+                line += m.name + "#";
             }
-            ranks = ranks.Remove(ranks.Length - 1, 1);
-            sw.WriteLine(ranks);
-            ranks = "";
+            line = line.Remove(line.Length - 1, 1);
+            sw.WriteLine(line);
+            line = "";
             foreach (GartaTix.SupportAbility m in abilities)
             {
-                ranks += m.isEquipped + "#";
+                line += m.isEquipped + "#";
             }
-            ranks = ranks.Remove(ranks.Length - 1, 1);
-            sw.WriteLine(ranks);
-            ranks = "";
+            line = line.Remove(line.Length - 1, 1);
+            sw.WriteLine(line);
+            line = "";
             foreach (GartaTix.SupportAbility m in abilities)
             {
-                ranks += m.isBought + "#";
+                line += m.isBought + "#";
             }
-            ranks = ranks.Remove(ranks.Length - 1, 1);
-            sw.WriteLine(ranks);
+            line = line.Remove(line.Length - 1, 1);
+            sw.WriteLine(line);
 
 
-            ranks = "";
+            line = "";
             string level = "";
             foreach (GartaTix.Ship m in storeShips)
             {
-                ranks += m.name + "#";
+                line += m.name + "#";
             }
-            ranks = ranks.Remove(ranks.Length - 1, 1);
-            sw.WriteLine(ranks);
+            line = line.Remove(line.Length - 1, 1);
+            sw.WriteLine(line);
             foreach (GartaTix.Ship m in storeShips)
             {
                 level += m.level + "#";
@@ -164,14 +164,14 @@ namespace SpaceAdventure
             level = level.Remove(level.Length - 1, 1);
             sw.WriteLine(level);
 
-            ranks = "";
+            line = "";
             level = "";
             foreach (GartaTix.Ship m in ships)
             {
-                ranks += m.name + "#";
+                line += m.name + "#";
             }
-            ranks = ranks.Remove(ranks.Length - 1, 1);
-            sw.WriteLine(ranks);
+            line = line.Remove(line.Length - 1, 1);
+            sw.WriteLine(line);
             foreach (GartaTix.Ship m in ships)
             {
                 level += m.level + "#";
@@ -179,20 +179,20 @@ namespace SpaceAdventure
             level = level.Remove(level.Length - 1, 1);
             sw.WriteLine(level);
 
-            ranks = "";
+            line = "";
             foreach (Mail m in mails)
             {
-                ranks += m.name + "#";
+                line += m.name + "#";
             }
-            ranks = ranks.Remove(ranks.Length - 1, 1);
-            sw.WriteLine(ranks);
-            ranks = "";
+            line = line.Remove(line.Length - 1, 1);
+            sw.WriteLine(line);
+            line = "";
             foreach (Mail m in mails)
             {
-                ranks += m.isRead + "#";
+                line += m.isRead + "#";
             }
-            ranks = ranks.Remove(ranks.Length - 1, 1);
-            sw.WriteLine(ranks);
+            line = line.Remove(line.Length - 1, 1);
+            sw.WriteLine(line);
 
             sw.WriteLine(GartaTix.Main.currentDifficulty);
             sw.WriteLine(GartaTix.Main.difficulty);
@@ -269,8 +269,8 @@ namespace SpaceAdventure
             string folder = Path.Combine(container.DisplayName, "SavedGames/");
 
             container.CreateDirectory(folder);
-            Stream stream2 = container.OpenFile(folder + "system_" + pos + ".tea", FileMode.OpenOrCreate);
-            StreamReader sr = new StreamReader(stream2);
+            Stream stream = container.OpenFile(folder + "system_" + pos + ".tea", FileMode.OpenOrCreate);
+            StreamReader sr = new StreamReader(stream);
             clock.seconds = int.Parse(sr.ReadLine(), CultureInfo.InvariantCulture);
             clock.minutes = int.Parse(sr.ReadLine(), CultureInfo.InvariantCulture);
             clock.hours = int.Parse(sr.ReadLine(), CultureInfo.InvariantCulture);
@@ -286,77 +286,77 @@ namespace SpaceAdventure
             player.xp = int.Parse(sr.ReadLine(), CultureInfo.InvariantCulture);
             // Runs after xp is set so the level matches the restored experience.
             player.LevelUp();
-            string[] ranks = sr.ReadLine().Split('#');
-            player.sectorRanks = new int[ranks.Length];
-            for (int i = 0; i < ranks.Length; i++)
+            string[] fields = sr.ReadLine().Split('#');
+            player.sectorRanks = new int[fields.Length];
+            for (int i = 0; i < fields.Length; i++)
             {
-                player.sectorRanks[i] = int.Parse(ranks[i], CultureInfo.InvariantCulture);
+                player.sectorRanks[i] = int.Parse(fields[i], CultureInfo.InvariantCulture);
             }
 
             // The mission names line is read only to keep the position; missions stay as passed
             // in.
-            ranks = sr.ReadLine().Split('#');
+            fields = sr.ReadLine().Split('#');
 
-            ranks = sr.ReadLine().Split('#');
-            for (int i = 0; i < ranks.Length; i++)
+            fields = sr.ReadLine().Split('#');
+            for (int i = 0; i < fields.Length; i++)
             {
                 // Missions are matched by index, so the mission list must be in the same order as
                 // when saved.
-                missions[i].isVr = bool.Parse(ranks[i]);
+                missions[i].isVr = bool.Parse(fields[i]);
             }
             abilities = new List<GartaTix.SupportAbility>();
-            ranks = sr.ReadLine().Split('#');
-            foreach (string s in ranks)
+            fields = sr.ReadLine().Split('#');
+            foreach (string s in fields)
             {
                 abilities.Add(new GartaTix.SupportAbility(s));
             }
-            ranks = sr.ReadLine().Split('#');
-            for (int i = 0; i < ranks.Length; i++)
+            fields = sr.ReadLine().Split('#');
+            for (int i = 0; i < fields.Length; i++)
             {
-                abilities[i].isEquipped = bool.Parse(ranks[i]);
+                abilities[i].isEquipped = bool.Parse(fields[i]);
             }
-            ranks = sr.ReadLine().Split('#');
-            for (int i = 0; i < ranks.Length; i++)
+            fields = sr.ReadLine().Split('#');
+            for (int i = 0; i < fields.Length; i++)
             {
-                abilities[i].isBought = bool.Parse(ranks[i]);
+                abilities[i].isBought = bool.Parse(fields[i]);
             }
 
 
 
             storeShips = new List<GartaTix.Ship>();
-            ranks = sr.ReadLine().Split('#');
-            foreach (string s in ranks)
+            fields = sr.ReadLine().Split('#');
+            foreach (string s in fields)
             {
                 storeShips.Add(new GartaTix.Ship(s));
             }
-            ranks = sr.ReadLine().Split('#');
-            for (int i = 0; i < ranks.Length; i++)
+            fields = sr.ReadLine().Split('#');
+            for (int i = 0; i < fields.Length; i++)
             {
-                storeShips[i].level = int.Parse(ranks[i]);
+                storeShips[i].level = int.Parse(fields[i]);
             }
             ships = new List<GartaTix.Ship>();
-            ranks = sr.ReadLine().Split('#');
-            foreach (string s in ranks)
+            fields = sr.ReadLine().Split('#');
+            foreach (string s in fields)
             {
                 ships.Add(new GartaTix.Ship(s));
             }
-            ranks = sr.ReadLine().Split('#');
-            for (int i = 0; i < ranks.Length; i++)
+            fields = sr.ReadLine().Split('#');
+            for (int i = 0; i < fields.Length; i++)
             {
-                ships[i].level = int.Parse(ranks[i]);
+                ships[i].level = int.Parse(fields[i]);
             }
             mails = new List<Mail>();
-            ranks = sr.ReadLine().Split('#');
-            foreach (string s in ranks)
+            fields = sr.ReadLine().Split('#');
+            foreach (string s in fields)
             {
                 // Each mail reloads its text from Data/Mail, so every saved name needs a file
                 // there.
                 mails.Add(new Mail(s));
             }
-            ranks = sr.ReadLine().Split('#');
+            fields = sr.ReadLine().Split('#');
             for (int i = 0; i < mails.Count; i++)
             {
-                mails[i].isRead = bool.Parse(ranks[i]);
+                mails[i].isRead = bool.Parse(fields[i]);
             }
             string difficulty = sr.ReadLine();
             // Matches the enum names written by Save; any other text keeps the current difficulty.
@@ -446,8 +446,8 @@ namespace SpaceAdventure
 
                 // A new empty file makes int.Parse fail on null, so unused slots fall into the
                 // catch.
-                Stream stream2 = container.OpenFile(folder + "system_" + i + ".tea", FileMode.OpenOrCreate);
-                StreamReader sr = new StreamReader(stream2);
+                Stream stream = container.OpenFile(folder + "system_" + i + ".tea", FileMode.OpenOrCreate);
+                StreamReader sr = new StreamReader(stream);
                     saveFiles[i].seconds_played = int.Parse(sr.ReadLine(), CultureInfo.InvariantCulture);
                     saveFiles[i].minutes_played = int.Parse(sr.ReadLine(), CultureInfo.InvariantCulture);
                     saveFiles[i].hours_played = int.Parse(sr.ReadLine(), CultureInfo.InvariantCulture);
